@@ -1,4 +1,3 @@
-Imports Quasi97.ihCallBacks
 Imports Quasi97.QuasiCls
 Imports Quasi97.iPTGCallBacks
 Imports System.Runtime.CompilerServices

@@ -50,7 +50,7 @@ Friend Class FrmProberInterface
 
             objProber.GetDeviceParameters(strDeviceParamList)
 
-            strProberRequest = objProber.GetProberError()
+            strProberRequest = objProber.GetProberError(True, True)
             If strProberRequest = "" Then
                 strProberRequest = "No Request"
             End If

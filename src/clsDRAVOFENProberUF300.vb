@@ -515,7 +515,7 @@ Public Class ClsDRAVOFENProberUF300
             GpibDevice.EndOfStringCharacter = Asc(vbLf)
             GpibDevice.EndOfStringComparison = EndOfStringComparison.EightBit
             GpibDevice.TerminateReadOnEndOfString = True
-            PrimaryAddress = CByte(addr)        '1 based
+            modGPIB.PrimaryAddress = CByte(addr)        '1 based
             ' If no listener answers at that address, the Device object still exists, but no clear
             ' is sent and no SRQ handler is attached.
             If Not GPIBIF.FindListener(New Address(CByte(addr))) Then response = -1
@@ -747,7 +747,7 @@ Public Class ClsDRAVOFENProberUF300
         watch.Reset()
 
         Do
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
             stb = GpibDevice.SerialPoll
         Loop Until watch.ElapsedTimems >= LoadWaferTimeout * 1000.0F Or stb <> 0
 
@@ -923,7 +923,7 @@ Public Class ClsDRAVOFENProberUF300
                     ' non-zero status byte or after LoadWaferTimeout seconds (250 s, compared as
                     ' 250000 ms).
                     Do
-                        Application.DoEvents()
+                        System.Windows.Forms.Application.DoEvents()
                         stb = GpibDevice.SerialPoll
                     Loop Until watch.ElapsedTimems >= LoadWaferTimeout * 1000.0F Or stb <> 0
                     Select Case stb
@@ -1012,7 +1012,7 @@ Public Class ClsDRAVOFENProberUF300
                     wafStat = ""
                     watch.Reset()
                     Do
-                        Application.DoEvents()
+                        System.Windows.Forms.Application.DoEvents()
                         stb = GpibDevice.SerialPoll
 
                         If stb <> 0 Then
@@ -1038,7 +1038,7 @@ Public Class ClsDRAVOFENProberUF300
                     If TestAllBlocks = 2 Then
                         watch.Reset()
                         Do
-                            Application.DoEvents()
+                            System.Windows.Forms.Application.DoEvents()
                             If sbar IsNot Nothing Then sbar.Text = _
                                     "Cassette Mode: Delay for Wafer ID Read: " & Math.Round(watch.ElapsedTimems / 1000.0F, 0) & _
                                     " / " & ReadWaferIDTimeout
@@ -1145,7 +1145,7 @@ Public Class ClsDRAVOFENProberUF300
         If sbar IsNot Nothing Then sbar.Text = "UnLoading the wafer"
         watch.Reset()
         Do
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
             stb = GpibDevice.SerialPoll
             If stb <> 0 Then
                 ' These bytes are progress reports and keep the wait going.
@@ -2753,7 +2753,27 @@ Public Class ClsDRAVOFENProberUF300
     End Function
 
     Public Function SetBBModeXY(ByRef rsltx As Integer, ByRef rsltY As Integer, ByRef ptnum As Short) As Boolean
-        Return False
+        Dim xloc, yloc As Single
+        Try
+            ' The prober's current position is bar point 1 (mode 0) or the last slider (mode 1).
+            GetXYCoordinates(xloc, yloc)
+            rsltx = CInt(xloc)
+            rsltY = CInt(yloc)
+            Select Case ptnum
+                Case 0
+                    BarSetPt1X = rsltx
+                    BarSetPt1Y = rsltY
+                Case 1
+                    ' Point 1 is slider 0, so the last slider is BrokenBarNumSliders - 1 pitches away.
+                    If BrokenBarNumSliders < 2 Then Return False
+                    BrokenBarXPitch = (xloc - BarSetPt1X) / (BrokenBarNumSliders - 1)
+                    BrokenBarYPitch = (yloc - BarSetPt1Y) / (BrokenBarNumSliders - 1)
+            End Select
+            Return True
+        Catch ex As Exception
+            ExceptionHandler("SetBBModeXY", ex, ErrModId)
+            Return False
+        End Try
     End Function
 
     Public Sub GoToBBSlider(ByRef dienum As Short)
@@ -3061,7 +3081,7 @@ Public Class ClsDRAVOFENProberUF300
             ' Ends on the first non-zero status byte, whatever it is, or at the timeout. Only
             ' successCode counts as done: 0 is reported as a timeout and 'Z' as aborted.
             Do
-                Application.DoEvents()
+                System.Windows.Forms.Application.DoEvents()
                 stb = GpibDevice.SerialPoll
             Loop Until watch.ElapsedTimems >= timeout * 1000.0F Or stb <> 0
 

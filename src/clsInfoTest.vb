@@ -32,7 +32,7 @@ Public Class clsInfoTest
 
                     ' In index order the current head supplies the column. Otherwise it supplies
                     ' the row.
-                    If objWaferDesc.ProductionOrder = eSearchOrder.eSearchIndex Then
+                    If objWaferDesc.ProductionOrder = clsWaferDesc.ProdOrder.RowThenCol Then
                         objProber.GetXYPositionInBlock(Pt, New Point(objProber.CurDieVector.X, QST.QuasiParameters.CurrentHead), objProber.CurrentBlock)
                     Else
                         objProber.GetXYPositionInBlock(Pt, New Point(QST.QuasiParameters.CurrentHead, objProber.CurDieVector.Y), objProber.CurrentBlock)

@@ -310,7 +310,7 @@ Public Class clsTester
             Do
                 ' Keeps the form responsive while waiting and lets UI handlers set AbortTest or
                 ' MagnetLoopAbort.
-                Application.DoEvents()
+                System.Windows.Forms.Application.DoEvents()
                 If (QST.QuasiParameters.AbortTest) Or (MagnetLoopAbort) Then
                     MagnetOverHeatDelayRoutine = False
                     Exit Function

@@ -129,7 +129,7 @@ Friend Class frmMain
                     ' And does not short-circuit, so UseCustomZ and CustomZInProbeContact are
                     ' always called, even when BrokenBar is False. Z is lifted only for broken bar
                     ' with custom Z in contact, and lowered again after the move.
-                    If objProber.BrokenBar And objProber.UseCustomZ() And objProber.CustomZInProbeContact() Then
+                    If objProber.BrokenBar And objProber.UseCustomZ And objProber.CustomZInProbeContact Then
                         objProber.Probe(False)
                         bProbeWasUP = True
                     End If
@@ -197,7 +197,7 @@ Friend Class frmMain
                         If lastHead < objWaferDesc.Blocks(.CurrentBlock).About.Columns And lastHead >= 0 Then
                             ' raise Z
                             bProbeWasUP = False
-                            If objProber.BrokenBar And objProber.UseCustomZ() And objProber.CustomZInProbeContact() Then
+                            If objProber.BrokenBar And objProber.UseCustomZ And objProber.CustomZInProbeContact Then
                                 objProber.Probe(False)
                                 bProbeWasUP = True
                             End If
@@ -274,7 +274,7 @@ Friend Class frmMain
                         If lastHead < objWaferDesc.Blocks(.CurrentBlock).About.Rows And lastHead >= 0 Then
                             ' raise Z
                             bProbeWasUP = False
-                            If objProber.BrokenBar And objProber.UseCustomZ() And objProber.CustomZInProbeContact() Then
+                            If objProber.BrokenBar And objProber.UseCustomZ And objProber.CustomZInProbeContact Then
                                 objProber.Probe(False)
                                 bProbeWasUP = True
                             End If
@@ -457,7 +457,7 @@ Friend Class frmMain
             If objProber.Probing And objProber.RefDieAcquired Then
                 bProbeWasUP = False
                 ' raise Z
-                If objProber.BrokenBar And objProber.UseCustomZ() And objProber.CustomZInProbeContact() Then
+                If objProber.BrokenBar And objProber.UseCustomZ And objProber.CustomZInProbeContact Then
                     objProber.Probe(False)
                     bProbeWasUP = True
                 End If
@@ -485,7 +485,7 @@ Friend Class frmMain
             ' comes back.
             SubFilterBlocks()
             RefreshCurBlockRowCol()
-            cmbDiesRange.SelectedIndex = objProber.TestAllBlocks()
+            cmbDiesRange.SelectedIndex = objProber.TestAllBlocks
             Dim MainTitle() As String
             MainTitle = Split(objWaferDesc.SetupName, "\")
             ' Only the file name part of the setup path goes in the title.
@@ -508,7 +508,7 @@ Friend Class frmMain
         Try
             With objWaferDesc
                 If objWaferDesc.LoadMapFromFile Then
-                    Blockmax = .Blocks(0).About.Columns() - 1
+                    Blockmax = .Blocks(0).About.Columns - 1
                 Else
                     Blockmax = .Blocks.Length - 1
                 End If
@@ -603,7 +603,7 @@ Friend Class frmMain
             chkStepUsingMap.Checked() = objProber.DontGoToDisabledDies
             ' Sets the combo from the stored value, which raises cmbDiesRange_SelectedIndexChanged
             ' and writes the same value back.
-            cmbDiesRange.SelectedIndex() = objProber.TestAllBlocks()
+            cmbDiesRange.SelectedIndex() = objProber.TestAllBlocks
 
             tbPushPin.Image = My.Resources.button_turn_off_01
 
@@ -664,7 +664,7 @@ Friend Class frmMain
                         For j = 0 To .About.Rows - 1
                             For k = 0 To .About.Columns - 1
                                 ' Point(j, k) is (row, column).
-                                If .Item(New Point(j, k)) = True Then
+                                If .DieON(New Point(j, k)) = True Then
                                     If .TestOutcome(New Point(j, k)) = 0 Then Total = Total + 1
                                 End If
                             Next k
@@ -751,6 +751,11 @@ Friend Class frmMain
         End Try
     End Sub
     Sub mnuProbeCardLayout_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuProbeCardLayout.Click
+        Try
+            GShowForm(gfrmProbeCard, GetType(FrmProbeCard))
+        Catch ex As System.Exception
+            ExceptionHandler("mnuProbeCardLayout_Click", ex, ErrModId)
+        End Try
     End Sub
     Sub mnuProberInterface_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuProberInterface.Click
         Try
@@ -821,7 +826,7 @@ Friend Class frmMain
     End Sub
     Sub mnuSetup_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuSetup.Click
         Try
-            GShowForm(gFrmWaferSetup, GetType(frmWaferSetup))
+            GShowForm(gFrmWaferSetup, GetType(FrmWaferFileSetup))
         Catch ex As System.Exception
             ExceptionHandler("mnuSetup_Click", ex, ErrModId)
         End Try

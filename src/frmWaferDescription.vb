@@ -891,7 +891,7 @@ Friend Class frmWaferDescription
                 objWaferDesc.lnRefDieName = Arr(0).ToString
                 ' The -1 accounts for the "NAME,XLOC,YLOC" header row that form load puts first in
                 ' the list.
-                objWaferDesc.Blocks.Item(0).About.RowRef = CShort(LstBxDieData.SelectedIndex - 1)
+                objWaferDesc.Blocks(0).About.RowRef = CShort(LstBxDieData.SelectedIndex - 1)
             End If
 
         End If
@@ -914,8 +914,8 @@ Friend Class frmWaferDescription
         TxtBxRefDieXoffset.Text = CStr(RefXDieImgPos - WPosX)
         TxtBxRefDieYoffset.Text = CStr(RefYDieImgPos - WPosY)
         ' The same offsets go into block 0 and into the ln fields that form load shows.
-        objWaferDesc.Blocks.Item(0).About.ColRefOffset = RefXDieImgPos - WPosX
-        objWaferDesc.Blocks.Item(0).About.RowRefOffset = RefYDieImgPos - WPosY
+        objWaferDesc.Blocks(0).About.ColRefOffset = RefXDieImgPos - WPosX
+        objWaferDesc.Blocks(0).About.RowRefOffset = RefYDieImgPos - WPosY
         objWaferDesc.lnRefDieXOffs = RefXDieImgPos - WPosX
         objWaferDesc.lnRefDieYOffs = RefYDieImgPos - WPosY
 
@@ -933,9 +933,9 @@ Friend Class frmWaferDescription
 
         objWaferDesc.MapFileList = strdata ' mapping the input data set to the class data set
         ' Block 0 becomes a root block of one column with one row per numeric die from the file.
-        objWaferDesc.Blocks.Item(0).About.ParentStructure = ""  'setting no parent for reference die
-        objWaferDesc.Blocks.Item(0).About.Columns = 1           'the column count is set to one for this block -- no columns required
-        objWaferDesc.Blocks.Item(0).About.Rows = CShort(strdata.Count) 'setting the rowe count to normal
+        objWaferDesc.Blocks(0).About.ParentStructure = ""  'setting no parent for reference die
+        objWaferDesc.Blocks(0).About.Columns = 1           'the column count is set to one for this block -- no columns required
+        objWaferDesc.Blocks(0).About.Rows = CShort(strdata.Count) 'setting the rowe count to normal
 
         objWaferDesc.UpdateWGridsHS()
         'Convert the description oriented parameters to XY locations

@@ -202,9 +202,9 @@ Friend Class frmWaferSliderMap
                 For dc = 0 To CShort(.About.Columns - 1)
                     Dim theDieIndex = New Point(CurIndex, dc)
                     If Testout < 0 Then
-                        DieMapXAR.Rows(redcIndex)(ARColindex) = .Die(theDieIndex)
+                        DieMapXAR.Rows(redcIndex)(ARColindex) = .DieON(theDieIndex)
                     Else
-                        If .Die(theDieIndex) = True Then
+                        If .DieON(theDieIndex) = True Then
                             DieMapXAR.Rows(redcIndex)(ARColindex) = .TestOutcome(theDieIndex)
                         Else
                             DieMapXAR.Rows(redcIndex)(ARColindex) = ""
@@ -252,8 +252,8 @@ Friend Class frmWaferSliderMap
                 For dc = 0 To CShort(.About.Columns - 1)
                     Dim theDieIndex = New Point(CurIndex, dc)
                     If Testout < 0 Then
-                        .Die(theDieIndex) = CBool(DieMapXAR.Rows(redcIndex)(ARColindex))
-                    ElseIf .Die(theDieIndex) Then
+                        .DieON(theDieIndex) = CBool(DieMapXAR.Rows(redcIndex)(ARColindex))
+                    ElseIf .DieON(theDieIndex) Then
                         .TestOutcome(theDieIndex) = CShort(DieMapXAR.Rows(redcIndex)(ARColindex))
                     End If
                     ARColindex = CShort(ARColindex + ColOffset)
@@ -346,7 +346,7 @@ Friend Class frmWaferSliderMap
                     For col = 0 To CShort(.About.Columns - 1)
                         Dim RCDex = New Point(row, col)
                         If cmbTestOutcome.SelectedIndex <= 0 Then
-                            .Die(RCDex) = False
+                            .DieON(RCDex) = False
                         Else
                             .TestOutcome(RCDex) = 2
                         End If
@@ -441,7 +441,7 @@ Friend Class frmWaferSliderMap
                     For col = 0 To CShort(.About.Columns - 1)
                         Dim RCdex = New Point(row, col)
                         If testout <= 0 Then
-                            .Die(RCdex) = True
+                            .DieON(RCdex) = True
                         Else
                             .TestOutcome(RCdex) = 0
                         End If
@@ -569,7 +569,7 @@ Friend Class frmWaferSliderMap
 			For row = 0 To CShort(.About.Rows - 1)
 				For col = 0 To CShort(.About.Columns - 1)
                     Dim RCdex = New Point(row, col)
-					If .Die(RCdex) Then
+					If .DieON(RCdex) Then
 						TectCountBT = CShort(TectCountBT + 1)
 						If .TestOutcome(RCdex) = TestOutcode Then
 							TestOutcodeBT = CShort(TestOutcodeBT + 1)

@@ -43,7 +43,7 @@ Module ModMain
 	Public gfrmPCAlign As New frmProbeCardAlign
 	Public gfrmTesterOpt As New frmTesterOptions
 	Public gFrmWaferDescr As New frmWaferDescription
-	Public gFrmWaferSetup As New frmWaferSetup
+	Public gFrmWaferSetup As New FrmWaferFileSetup
 	Public gFrmWaferSM As New frmWaferSliderMap
 	Public gFrmProberInterface As New FrmProberInterface
 	Public gfrmProbeTipClean As New frmProbeTipClean

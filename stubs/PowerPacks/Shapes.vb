@@ -1,0 +1,178 @@
+' Stand-in for Microsoft.VisualBasic.PowerPacks (the Visual Basic Power Packs line and shape controls), which cannot
+' be had here. Only what the add-in's forms use: a ShapeContainer control that draws its rectangle and oval shapes.
+Namespace Microsoft.VisualBasic.PowerPacks
+
+    Public MustInherit Class Shape
+        Private lBounds As New Rectangle(0, 0, 75, 23)
+        Private lBackColor As Color = SystemColors.Control
+        Private lBorderColor As Color = SystemColors.WindowText
+        Private lFillColor As Color = Color.Transparent
+        Private lVisible As Boolean = True
+        Public Property Name As String
+        Friend Parent As ShapeContainer
+
+        Public Property BackColor As Color
+            Get
+                Return lBackColor
+            End Get
+            Set(ByVal value As Color)
+                lBackColor = value
+                Redraw()
+            End Set
+        End Property
+        Public Property BorderColor As Color
+            Get
+                Return lBorderColor
+            End Get
+            Set(ByVal value As Color)
+                lBorderColor = value
+                Redraw()
+            End Set
+        End Property
+        Public Property FillColor As Color
+            Get
+                Return lFillColor
+            End Get
+            Set(ByVal value As Color)
+                lFillColor = value
+                Redraw()
+            End Set
+        End Property
+        Public Property Visible As Boolean
+            Get
+                Return lVisible
+            End Get
+            Set(ByVal value As Boolean)
+                lVisible = value
+                Redraw()
+            End Set
+        End Property
+        Public Property Location As Point
+            Get
+                Return lBounds.Location
+            End Get
+            Set(ByVal value As Point)
+                lBounds.Location = value
+                Redraw()
+            End Set
+        End Property
+        Public Property Size As Size
+            Get
+                Return lBounds.Size
+            End Get
+            Set(ByVal value As Size)
+                lBounds.Size = value
+                Redraw()
+            End Set
+        End Property
+        Public Property Left As Integer
+            Get
+                Return lBounds.X
+            End Get
+            Set(ByVal value As Integer)
+                Location = New Point(value, lBounds.Y)
+            End Set
+        End Property
+        Public Property Top As Integer
+            Get
+                Return lBounds.Y
+            End Get
+            Set(ByVal value As Integer)
+                Location = New Point(lBounds.X, value)
+            End Set
+        End Property
+        Public Property Width As Integer
+            Get
+                Return lBounds.Width
+            End Get
+            Set(ByVal value As Integer)
+                Size = New Size(value, lBounds.Height)
+            End Set
+        End Property
+        Public Property Height As Integer
+            Get
+                Return lBounds.Height
+            End Get
+            Set(ByVal value As Integer)
+                Size = New Size(lBounds.Width, value)
+            End Set
+        End Property
+
+        Private Sub Redraw()
+            If Parent IsNot Nothing Then Parent.Invalidate()
+        End Sub
+
+        Friend Sub Draw(ByVal g As Graphics)
+            If Not lVisible Then Exit Sub
+            Dim r As New Rectangle(lBounds.X, lBounds.Y, lBounds.Width - 1, lBounds.Height - 1)
+            Using fill As New SolidBrush(If(lFillColor.A = 0, lBackColor, lFillColor)), pen As New Pen(lBorderColor)
+                If fill.Color.A <> 0 Then FillShape(g, fill, r)
+                DrawShape(g, pen, r)
+            End Using
+        End Sub
+        Protected MustOverride Sub FillShape(ByVal g As Graphics, ByVal b As Brush, ByVal r As Rectangle)
+        Protected MustOverride Sub DrawShape(ByVal g As Graphics, ByVal p As Pen, ByVal r As Rectangle)
+    End Class
+
+    Public Class RectangleShape
+        Inherits Shape
+        Public Property CornerRadius As Integer
+
+        Protected Overrides Sub FillShape(ByVal g As Graphics, ByVal b As Brush, ByVal r As Rectangle)
+            g.FillRectangle(b, r)
+        End Sub
+        Protected Overrides Sub DrawShape(ByVal g As Graphics, ByVal p As Pen, ByVal r As Rectangle)
+            g.DrawRectangle(p, r)
+        End Sub
+    End Class
+
+    Public Class OvalShape
+        Inherits Shape
+
+        Protected Overrides Sub FillShape(ByVal g As Graphics, ByVal b As Brush, ByVal r As Rectangle)
+            g.FillEllipse(b, r)
+        End Sub
+        Protected Overrides Sub DrawShape(ByVal g As Graphics, ByVal p As Pen, ByVal r As Rectangle)
+            g.DrawEllipse(p, r)
+        End Sub
+    End Class
+
+    Public Class ShapeCollection
+        Inherits System.Collections.ObjectModel.Collection(Of Shape)
+        Private ReadOnly Owner As ShapeContainer
+
+        Friend Sub New(ByVal container As ShapeContainer)
+            Owner = container
+        End Sub
+        Public Sub AddRange(ByVal shapes() As Shape)
+            For Each s As Shape In shapes
+                Add(s)
+            Next
+        End Sub
+        Protected Overrides Sub InsertItem(ByVal index As Integer, ByVal item As Shape)
+            item.Parent = Owner
+            MyBase.InsertItem(index, item)
+            Owner.Invalidate()
+        End Sub
+    End Class
+
+    Public Class ShapeContainer
+        Inherits Control
+        Public ReadOnly Property Shapes As ShapeCollection
+
+        Public Sub New()
+            Shapes = New ShapeCollection(Me)
+            Dock = DockStyle.Fill
+            SetStyle(ControlStyles.SupportsTransparentBackColor, True)
+            BackColor = Color.Transparent
+        End Sub
+
+        Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+            MyBase.OnPaint(e)
+            For Each s As Shape In Shapes
+                s.Draw(e.Graphics)
+            Next
+        End Sub
+    End Class
+
+End Namespace
