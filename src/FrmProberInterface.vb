@@ -58,7 +58,7 @@ Friend Class FrmProberInterface
 
             LblProbStat.Text = "Prober Status:  " & objProber.GetProberStatus()
 
-            objProber.GetCassetteStatus(strCassetteStatus)
+            objProber.GetCassetteStatus(strCassetteStatus, True)
             If strCassetteStatus <> "" Then
                 ' The reply must contain a ";", and its second part must have at least five "|"
                 ' fields, or indices 3 and 4 below throw.

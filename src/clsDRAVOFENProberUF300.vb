@@ -1208,7 +1208,7 @@ Public Class ClsDRAVOFENProberUF300
         wtmpstr = ProcessStringStripLeftnRight(respstr, "i", EOString)
 
         If Len(wtmpstr) <> 0 And IsNumeric(wtmpstr) Then
-            Short.Parse(wtmpstr)
+            Return Short.Parse(wtmpstr)
         End If
         Return 0
 

@@ -1,0 +1,156 @@
+Imports System.IO
+
+' The host's calls into Driver (J1, J2, J4, J5) and the tester settings file (J21).
+<TestFixture>
+Public Class DriverTests
+
+    ' A host notifier: UpdateUserFeedback sets its Message and Progress.
+    Public Class Notifier
+        Public ReadOnly Seen As New List(Of String)
+        Public Property Progress As Single
+        Public Property Message As String
+            Get
+                Return Seen(Seen.Count - 1)
+            End Get
+            Set(ByVal value As String)
+                Seen.Add(value)
+            End Set
+        End Property
+    End Class
+
+    <Test>
+    Public Sub Initialize3_OpensTheSetupConnectsTheProberAndTakesTheRefDie()
+        Dim qst As New Quasi97.Application
+        qst.MsgBoxAnswer = MsgBoxResult.Ok
+        Dim drv As New Driver
+        Dim note As New Notifier
+        drv.AddNotifier(note)
+        qst.LoadOption(drv)
+        drv.Initialize3("", qst)
+
+        Assert.That(qst.Messages, [Is].Empty)
+        Assert.That(drv.Initialized, [Is].True)
+        Assert.That(note.Seen, Does.Contain("Connecting to DRAVOFEN Prober"))
+        Assert.That(objWaferDesc.SetupName, Does.EndWith("generic.mdb"))
+        Assert.That(objProber.RefDieAcquired, [Is].True)
+    End Sub
+
+    <Test>
+    Public Sub ShowUserMenu_ShowsTheMainFormAndDiagnosticsOpen()
+        Dim drv As Driver = StartAddIn()
+        drv.ShowUserMenu()
+        Assert.That(gfrmMain.Visible, [Is].True)
+        Assert.That(gfrmMain.Text, Does.Contain("generic"))
+        drv.ShowDiagnostics()
+        Assert.That(gFrmDiag.Visible, [Is].True)
+        Assert.That(Host.Messages, [Is].Empty)
+    End Sub
+
+    <Test>
+    Public Sub MissingSetupFile_CancelTakesTheGenericSetup()
+        KeepingSettings(
+            Sub()
+                Dim settings As String = Path.Combine(DataFolder, "DRAVOFENSetup.xml")
+                File.WriteAllText(settings, File.ReadAllText(settings).Replace("generic.mdb", "nowhere.mdb"))
+                StartAddIn(MsgBoxResult.Cancel)
+                Assert.That(Host.Messages(0), Does.Contain("nowhere.mdb"))
+                Assert.That(objTester.WaferSetupFile, Does.EndWith("generic.mdb"))
+                Assert.That(objWaferDesc.SetupName, Does.EndWith("generic.mdb"))
+            End Sub)
+    End Sub
+
+    <Test>
+    Public Sub ProductionRun_GradesEveryEnabledDieAndRecordsSliderInfo()
+        Dim drv As Driver = StartAddIn()
+        objProber.TestAllBlocks = 1
+        objWaferDesc.ResetTestoutcomes()
+        Host.TestSequencer.TestObjNet.colResults(0).PASSLIST.Add(5)
+
+        Host.QuasiParameters.Start = True
+
+        Dim blk As clsBlock = objWaferDesc.Blocks(0)
+        For r As Integer = 0 To blk.About.Rows - 1
+            For c As Integer = 0 To blk.About.Columns - 1
+                Assert.That(blk.TestOutcome(New Point(r, c)), [Is].EqualTo(7), "die " & r & "," & c)
+            Next
+        Next
+        Assert.That(Host.QuasiParameters.BreakProduction, [Is].True)
+        Dim results = Host.StaticTests.Results
+        Assert.That(results.GetResult(0, "Wafer ID"), [Is].EqualTo(objProber.waferPartID))
+        Assert.That(results.GetResult(0, "Real Block"), [Is].EqualTo("0000"))
+        Assert.That(results.GetResult(0, "User Row"), [Is].Not.Empty)
+        Assert.That(Host.Messages, [Is].Empty)
+    End Sub
+
+    <Test>
+    Public Sub OpenSetupFileTerminate_RegistersTheSliderInfoTestOnce()
+        Dim drv As Driver = StartAddIn()
+        drv.OpenSetupFileTerminate("", Nothing)
+        Assert.That(Host.StaticTests.ColnonPreampTests.Count, [Is].EqualTo(1))
+        Assert.That(Host.StaticTests.ColnonPreampTests(1).ID, [Is].EqualTo("Slider Info"))
+        Assert.That(Host.StaticTests.ResultNames, Does.Contain("Wafer Temp"))
+    End Sub
+
+    <Test>
+    Public Sub Terminate_SavesSettingsAndRestoresTheHostFlags()
+        KeepingSettings(
+            Sub()
+                Dim drv As Driver = StartAddIn()
+                Dim qst As Quasi97.Application = Host
+                objTester.WaferMapNumber = 3
+                drv.Terminate()
+                Assert.That(qst.Barx2G3Parameters.SkipProbeCardRead, [Is].False)
+                Assert.That(qst.OptionsParameters.DisableHdSelectRestore, [Is].False)
+                Assert.That(qst.StaticTests.ColnonPreampTests.Count, [Is].EqualTo(0))
+                Assert.That(gfrmMain.IsDisposed, [Is].True)
+                Assert.That(File.ReadAllText(Path.Combine(DataFolder, "DRAVOFENSetup.xml")), Does.Contain("<WaferMapNumber>3</WaferMapNumber>"))
+            End Sub)
+    End Sub
+
+    <Test>
+    Public Sub Settings_StoreThenRestoreGiveTheSameValues()
+        KeepingSettings(
+            Sub()
+                StartAddIn()
+                objProber.BrokenBarXPitch = 250.5
+                objTester.AutoLogChange = 20
+                objTester.MapHeadsToCH1 = True
+                objTester.StoreParameters()
+                objProber.BrokenBarXPitch = 1
+                objTester.AutoLogChange = 0
+                objTester.MapHeadsToCH1 = False
+                Assert.That(objTester.RestoreParameters(), [Is].True)
+                Assert.That(objProber.BrokenBarXPitch, [Is].EqualTo(250.5))
+                Assert.That(objTester.AutoLogChange, [Is].EqualTo(20))
+                Assert.That(objTester.PrbBothChannels, [Is].True)
+            End Sub)
+    End Sub
+
+    <Test>
+    Public Sub Settings_AnOldIniFileIsConvertedWhenNoXmlExists()
+        KeepingSettings(
+            Sub()
+                StartAddIn()
+                File.Delete(Path.Combine(DataFolder, "DRAVOFENSetup.xml"))
+                File.WriteAllText(Path.Combine(DataFolder, "DRAVOFENSetup.ini"), "[Options]" & vbLf & "GPIBAddress=7" & vbLf & "AutoLogChange=1A" & vbLf & "[Broken Bar]" & vbLf & "NumSliders=12" & vbLf)
+                Assert.That(objTester.RestoreParameters(), [Is].True)
+                Assert.That(objTester.GPIBaddress, [Is].EqualTo(7))
+                Assert.That(objTester.AutoLogChange, [Is].EqualTo(26))
+                Assert.That(objProber.BrokenBarNumSliders, [Is].EqualTo(12))
+                Assert.That(File.Exists(Path.Combine(DataFolder, "DRAVOFENSetup.xml")), [Is].True)
+            End Sub)
+    End Sub
+
+    <Test>
+    Public Sub Settings_AMissingFileKeepsTheValuesAndWarns()
+        KeepingSettings(
+            Sub()
+                StartAddIn()
+                File.Delete(Path.Combine(DataFolder, "DRAVOFENSetup.xml"))
+                objTester.GPIBaddress = 9
+                Assert.That(objTester.RestoreParameters(), [Is].False)
+                Assert.That(objTester.GPIBaddress, [Is].EqualTo(9))
+                Assert.That(Host.Messages(Host.Messages.Count - 1), Does.Contain("was not found"))
+            End Sub)
+    End Sub
+End Class

@@ -1,0 +1,148 @@
+Imports System.Reflection
+
+''' <summary>
+''' The add-in's own forms and video switch, driven through their buttons against the stand-in
+''' prober at the shipped GPIB address.
+''' </summary>
+<TestFixture>
+Public Class FormsTests
+
+    <SetUp>
+    Public Sub Setup()
+        ModMain.QST = New Quasi97.Application With {.MsgBoxAnswer = MsgBoxResult.Ok}
+        ModMain.objProber.Connect(5)
+    End Sub
+
+    <TearDown>
+    Public Sub TearDown()
+        ModMain.gfrmMain.chkBrokenBar.Checked = False
+        ModMain.objVideo.Terminate()
+        ModMain.QST = Nothing
+    End Sub
+
+    ''' <summary>A click on a button or menu item, as its Handles clause receives it.</summary>
+    Private Sub Click(ByVal item As Object)
+        item.GetType.GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {GetType(EventArgs)}, Nothing).Invoke(item, {EventArgs.Empty})
+    End Sub
+
+    <Test>
+    Public Sub J12_SetPt1ThenSetPt2_GiveThePitchFromTheProberPositions()
+        Dim x1, y1, x2, y2 As Single
+        ModMain.objProber.HandleUnproccessedSRQs()
+        Assert.That(ModMain.objProber.Start(), Iz.True)
+        ModMain.objProber.BrokenBarNumSliders = 5
+        ModMain.objProber.GetXYCoordinates(x1, y1)
+        Click(ModMain.gfrmMain.cmdSetPt1)
+        Assert.That(ModMain.gfrmMain.txtSetPtX1.Text, Iz.EqualTo(CStr(CInt(x1))))
+        Assert.That(ModMain.objProber.BarSetPt1Y, Iz.EqualTo(CInt(y1)))
+
+        ModMain.objProber.GoToAbsolutePosition(4000, -2000)
+        ModMain.objProber.GetXYCoordinates(x2, y2)
+        Assert.That(x2, Iz.Not.EqualTo(x1))
+        Click(ModMain.gfrmMain.cmdSetPt2)
+        Assert.That(ModMain.objProber.BrokenBarXPitch, Iz.EqualTo((x2 - CInt(x1)) / 4).Within(0.01))
+        Assert.That(ModMain.objProber.BrokenBarYPitch, Iz.EqualTo((y2 - CInt(y1)) / 4).Within(0.01))
+        Assert.That(ModMain.gfrmMain.txtXSliderBarPitch.Text, Iz.EqualTo(CStr(ModMain.objProber.BrokenBarXPitch)))
+        Assert.That(ModMain.QST.Messages, Iz.Empty)
+    End Sub
+
+    <Test>
+    Public Sub J12_SetPt2WithOneSlider_LeavesThePitch()
+        ModMain.objProber.BrokenBarNumSliders = 1
+        ModMain.objProber.BrokenBarXPitch = 123
+        Click(ModMain.gfrmMain.cmdSetPt2)
+        Assert.That(ModMain.objProber.BrokenBarXPitch, Iz.EqualTo(123))
+    End Sub
+
+    <Test>
+    Public Sub J23_BarSetupEntry_ChangesDieXYPositionOfAnArcBlock()
+        Dim blk As New clsBlock With {.About = New clsBlockInfo With {.Rows = 5, .RowPitch = 1000, .ColPitch = 500}}
+        Dim before, after As PointF
+        ModMain.objWaferDesc = New clsWaferDesc With {.Blocks = {blk}}
+        ModMain.gfrmBarSetup.Dispose()
+        ModMain.objTester.BarSetupParams.Clear()
+        ModMain.ProbeStepXDirection = 1
+        ModMain.ProbeStepYDirection = 1
+        ModMain.objProber.CurrentBlock = 0
+        ModMain.gfrmMain.chkBrokenBar.Checked = False
+        ModMain.gfrmMain.chkBrokenBar.Checked = True
+        blk.DieXYPosition(New Point(2, 0), before)
+
+        With ModMain.gfrmBarSetup.grdBarSetup.Rows(0)
+            .Cells("Radius").Value = 50000.0F
+            .Cells("Pitch").Value = 1000.0F
+            .Cells("CenterDieLocation").Value = "2000;0"
+            .Cells("EndDieLocation").Value = "4000;0"
+        End With
+        blk.DieXYPosition(New Point(2, 0), after)
+
+        Assert.That(ModMain.objTester.BarSetupParams.Count, Iz.EqualTo(1))
+        Assert.That(ModMain.objProber.PartRadius, Iz.EqualTo(50000))
+        Assert.That(after, Iz.Not.EqualTo(before))
+        Assert.That(ModMain.QST.Messages, Iz.Empty)
+    End Sub
+
+    <Test>
+    Public Sub J22_Diagnostics_ShowsProberValuesAndCommandReply()
+        ModMain.gfrmMain.mnuDiagnostics_Click(Nothing, EventArgs.Empty)
+        With ModMain.gFrmDiag
+            Assert.That(.TxtProberID.Text, Iz.Not.Empty.And.EqualTo(ModMain.objProber.GetProberID()))
+            Assert.That(.TxtMotorX.Text, Iz.EqualTo(CStr(ModMain.objProber.ReadXYMotorPos.X)))
+            Assert.That(.LstListeners.Items, Has.Member("5"))
+            .TxtCommand.Text = "B"
+            Click(.CmdSend)
+            Assert.That(.TxtReply.Text, Does.Contain(ModMain.objProber.GetProberID()))
+        End With
+        Assert.That(ModMain.QST.Messages, Iz.Empty)
+    End Sub
+
+    <Test>
+    Public Sub J24_ProbeCardChange_ShowsTheAlignmentResult()
+        Dim raw As String = ""
+        Click(ModMain.gfrmPCAlign.BtnProbeCardChange)
+        ModMain.objProber.GetProbeCardAllignResult(raw)
+        With ModMain.gfrmProbeCardChange.LstResult.Items
+            Assert.That(.Count, Iz.EqualTo(21))
+            Assert.That(.Item(0), Iz.EqualTo("DeviceName:  " & Mid(raw, 1, 16)))
+            Assert.That(.Item(7), Iz.EqualTo("CardCenterX:  " & CStr(Mid(raw, 42, 8) / 10)))
+        End With
+        Assert.That(ModMain.QST.Messages, Iz.Empty)
+    End Sub
+
+    <Test>
+    Public Sub J17_ApplyLayout_NumbersTheSitesDownEachColumn()
+        ModMain.gfrmMain.mnuProbeCardLayout_Click(Nothing, EventArgs.Empty)
+        With ModMain.gfrmProbeCard
+            .TxtNumRows.Text = "2"
+            .TxtNumCols.Text = "3"
+            Click(.CmdApplyLayout)
+            Dim t As DataTable = .grdProbeLayout.DataSource
+            Assert.That(t.Rows.Count, Iz.EqualTo(2))
+            Assert.That(t.Rows(1)("C1"), Iz.EqualTo("1"))
+            Assert.That(t.Rows(0)("C3"), Iz.EqualTo("4"))
+        End With
+    End Sub
+
+    <Test>
+    Public Sub J13_VideoSwitch_WithTheOption_ShowsAndHidesTheScreen()
+        ModMain.QST.MsgBoxAnswer = MsgBoxResult.Yes
+        ModMain.objTester.VideoDriver = ""
+        ModMain.gfrmMain.cmdVideo.Checked = False
+        Dim opt As Object = ModMain.QST.HOptionManager.GetPointerByFunction("AlignVideo")
+        Assert.That(ModMain.objTester.VideoDriver, Iz.EqualTo(opt.GetHandle.ID))
+        ModMain.gfrmMain.cmdVideo.Checked = True
+        Assert.That(opt.ScreenWindow.Visible, Iz.True)
+        ModMain.gfrmMain.cmdVideo.Checked = False
+        Assert.That(opt.ScreenWindow.Visible, Iz.False)
+        ModMain.objVideo.ShowControlWindow()
+        Assert.That(opt.ControlWindow.Visible, Iz.True)
+    End Sub
+
+    <Test>
+    Public Sub J13_VideoSwitch_WithoutTheOption_DoesNothing()
+        ModMain.objVideo.Terminate()
+        ModMain.gfrmMain.cmdVideo.Checked = Not ModMain.gfrmMain.cmdVideo.Checked
+        ModMain.objVideo.ShowControlWindow()
+        Assert.That(ModMain.QST.Messages, Iz.Empty)
+    End Sub
+End Class

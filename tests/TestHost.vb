@@ -1,0 +1,35 @@
+Imports System.IO
+
+' Starts the add-in as the host program does: the host object, the Driver loaded into it, Initialize3 and
+' OpenSetupFileTerminate. Message boxes answer `answer` without showing, and are kept in Host.Messages.
+Module TestHost
+    Public ReadOnly DataFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "DalviDor Int'l", "SolbeZa")
+
+    Public Function StartAddIn(Optional ByVal answer As MsgBoxResult = MsgBoxResult.Ok) As Driver
+        Dim qst As New Quasi97.Application
+        qst.MsgBoxAnswer = answer
+        Dim drv As New Driver
+        qst.LoadOption(drv)
+        drv.Initialize3("", qst)
+        drv.OpenSetupFileTerminate("", Nothing)
+        Return drv
+    End Function
+
+    Public ReadOnly Property Host As Quasi97.Application
+        Get
+            Return ModMain.QST
+        End Get
+    End Property
+
+    ' Runs body with the data folder's settings file as it is now, and puts it back afterwards.
+    Public Sub KeepingSettings(ByVal body As Action)
+        Dim settings As String = Path.Combine(DataFolder, "DRAVOFENSetup.xml")
+        Dim saved As String = File.ReadAllText(settings)
+        Try
+            body()
+        Finally
+            File.WriteAllText(settings, saved)
+            File.Delete(Path.Combine(DataFolder, "DRAVOFENSetup.ini"))
+        End Try
+    End Sub
+End Module

@@ -1,0 +1,241 @@
+Imports System.IO
+
+''' <summary>
+''' Wafer setups made as the program makes them: File > New copies the template, Describe Wafer
+''' adds structures and builds, the die map edits blocks, Save/Save As/Open go through the file.
+''' </summary>
+<TestFixture>
+Public Class WaferDescTests
+    Private Dir As String
+
+    <SetUp>
+    Public Sub Setup()
+        Dir = Path.Combine(Path.GetTempPath(), "wdt" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Dir)
+        ModMain.objTester.WaferMapNumber = 1
+        ModMain.QST = New Quasi97.Application With {.MsgBoxAnswer = MsgBoxResult.Ok}
+    End Sub
+
+    <TearDown>
+    Public Sub TearDown()
+        ModMain.objWaferDesc.CloseDbase()
+        ModMain.QST = Nothing
+        Directory.Delete(Dir, True)
+    End Sub
+
+    ''' <summary>
+    ''' File > New (copy of the template), then Describe Wafer: root "Bar" (2 x 3, prefix R) with
+    ''' child "Sl" (2 x 2, prefix S), Build Wafer Setup.
+    ''' </summary>
+    Private Function NewBuiltSetup(ByVal name As String) As clsWaferDesc
+        Dim file As String = Path.Combine(Dir, name)
+        FileCopy(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../src/Data/wfsetups.mdt"), file)
+        Dim w As New clsWaferDesc
+        ModMain.objWaferDesc = w
+        w.SetDBase(file)
+        w.RestoreParameters(-1)
+        Dim root = w.AddWFStructure
+        root.StrName = "Bar" : root.Prefix = "R" : root.Rows = 2 : root.Columns = 3
+        Dim child = w.AddWFStructure
+        child.StrName = "Sl" : child.Prefix = "S" : child.Rows = 2 : child.Columns = 2 : child.ParentStructure = "Bar"
+        w.UpdateWGridsHS()
+        w.BuildWaferMap()
+        w.StoreParameters(-1)
+        w.CloseDbase()
+        w.SetDBase(w.SetupName)
+        w.RestoreParameters(-1)
+        Return w
+    End Function
+
+    <Test>
+    Public Sub J14_BuildWaferSetup_GivesOneChildBlockPerParentDie()
+        Dim w = NewBuiltSetup("b.mdb")
+        Assert.That(w.Blocks.Length, Iz.EqualTo(7))
+        Assert.That(w.Blocks(0).About.Children, Iz.EqualTo(1))
+        Assert.That(w.Blocks(6).ParentBlock, Iz.SameAs(w.Blocks(0)))
+        Assert.That(w.Blocks(6).BlockPt, Iz.EqualTo(New Point(1, 2)))
+        Assert.That(w.Blocks(6).BlockName, Iz.EqualTo("R(1-2)S"))
+        Assert.That(w.GetUsrBlockFromReal(w.Blocks(6).BlockName), Iz.EqualTo("R(2-3)S"))
+        Dim r, c As Short
+        w.GetRealFromUserSTR("2", "1", r, c, "R(2-3)S")
+        Assert.That(New Point(r, c), Iz.EqualTo(New Point(1, 0)))
+        ' Removing the parent takes its child with it.
+        w.RemoveWFStructure(0, "Bar")
+        Assert.That(w.NumberOfStructures, Iz.EqualTo(0))
+    End Sub
+
+    <Test>
+    Public Sub J10_NewSaveSaveAsReopen_KeepsStructuresMapsAndOutcomes()
+        Dim w = NewBuiltSetup("a.mdb")
+        w.Blocks(3).TestOutcome(New Point(1, 1)) = 4
+        w.Blocks(3).DieON(New Point(0, 1)) = False
+        w.ProductionOrder = clsWaferDesc.ProdOrder.ColThenRow
+        w.StoreParameters(-1) ' Save
+        ' Describe Wafer > add map "Alt": the current flags are stored as map 2, then changed.
+        w.MapCrossRefXAR.Add(New clsWaferDesc.clsWaferMapItem With {.MapName = "Alt", .MapNumber = 2})
+        ModMain.objTester.WaferMapNumber = 2
+        w.StoreParameters(-1)
+        w.Blocks(3).DieON(New Point(0, 1)) = True
+        w.StoreParameters(-1)
+        ' Save As
+        Dim copy As String = Path.Combine(Dir, "copy.mdb")
+        w.CloseDbase()
+        FileCopy(w.SetupName, copy)
+        w.SetDBase(copy)
+        w.RestoreParameters(-1)
+        w.StoreParameters(-1)
+        w.CloseDbase()
+        ' Open
+        Dim w2 As New clsWaferDesc
+        ModMain.objWaferDesc = w2
+        ModMain.objTester.WaferMapNumber = 1
+        w2.SetDBase(copy)
+        w2.RestoreParameters(-1)
+        Assert.That(w2.NumberOfStructures, Iz.EqualTo(2))
+        Assert.That(w2.GetWaferStructure(0, "Sl").ParentStructure, Iz.EqualTo("Bar"))
+        Assert.That(w2.ProductionOrder, Iz.EqualTo(clsWaferDesc.ProdOrder.ColThenRow))
+        Assert.That(w2.MapCrossRefXAR.ConvertAll(Function(m) m.MapName), Iz.EqualTo({"Map1", "Alt"}))
+        Assert.That(w2.Blocks(3).TestOutcome(New Point(1, 1)), Iz.EqualTo(4))
+        Assert.That(w2.Blocks(3).DieON(New Point(0, 1)), Iz.False)
+        ModMain.objTester.WaferMapNumber = 2
+        w2.RestoreParameters(-1)
+        Assert.That(w2.Blocks(3).DieON(New Point(0, 1)), Iz.True)
+        ' Deleting a map drops its flags: map 2 dies read back as all enabled.
+        w2.Blocks(3).DieON(New Point(0, 0)) = False
+        w2.StoreParameters(-1)
+        w2.DeleteWholeMap("Alt")
+        w2.RestoreParameters(-1)
+        Assert.That(w2.Blocks(3).DieON(New Point(0, 0)), Iz.True)
+        Assert.That(w2.MapCrossRefXAR.Count, Iz.EqualTo(1))
+    End Sub
+
+    <Test>
+    Public Sub J10_MapStoredBeforeStructureShrank_StillRestores()
+        Dim w = NewBuiltSetup("s.mdb")
+        w.MapCrossRefXAR.Add(New clsWaferDesc.clsWaferMapItem With {.MapName = "Alt", .MapNumber = 2})
+        ModMain.objTester.WaferMapNumber = 2
+        w.StoreParameters(-1)
+        ModMain.objTester.WaferMapNumber = 1
+        w.GetWaferStructure(0, "Sl").Rows = 1
+        w.StoreParameters(-1)
+        ModMain.objTester.WaferMapNumber = 2
+        w.RestoreParameters(-1)
+        Assert.That(w.Blocks(1).About.Rows, Iz.EqualTo(1))
+    End Sub
+
+    <Test>
+    Public Sub J14_MapFromFile_BuildsOneBlockOfTheFileDies()
+        Dim w = NewBuiltSetup("f.mdb")
+        w.LoadMapFromFile = True
+        ' Build Map, as frmWaferDescription does it: all structures but block 0's go.
+        For i As Single = 0 To w.NumberOfStructures
+            w.RemoveWFStructure(CShort(i), "")
+        Next
+        w.MapFileList = New List(Of clsWaferDesc.MapFList) From {
+            New clsWaferDesc.MapFList With {.Id = "D1", .XLoc = "0", .YLoc = "0"},
+            New clsWaferDesc.MapFList With {.Id = "D2", .XLoc = "100", .YLoc = "50"}}
+        w.Blocks(0).About.ParentStructure = ""
+        w.Blocks(0).About.Columns = 1
+        w.Blocks(0).About.Rows = 2
+        w.UpdateWGridsHS()
+        w.BuildWaferMap()
+        w.StoreParameters(-1)
+        w.CloseDbase()
+        w.SetDBase(w.SetupName)
+        w.RestoreParameters(-1)
+        Assert.That(w.LoadMapFromFile, Iz.True)
+        Assert.That(w.Blocks.Length, Iz.EqualTo(1))
+        Assert.That(w.Blocks(0).About.Rows, Iz.EqualTo(2))
+        Assert.That(w.GetHeadSN(New Point(1, 0), 0), Iz.EqualTo("D2"))
+    End Sub
+
+    <Test>
+    Public Sub J11_TotalSelected_CountsEnabledUntestedLeafDies()
+        Dim w = NewBuiltSetup("t.mdb")
+        w.Blocks(0).DieON(New Point(0, 0)) = False ' disables child block 1
+        w.Blocks(2).DieON(New Point(0, 0)) = False
+        w.Blocks(3).TestOutcome(New Point(1, 1)) = 1
+        ModMain.gfrmMain.mnuCalcTotalSelected_Click(Nothing, Nothing)
+        Assert.That(ModMain.gfrmMain._sbar_Panel1.Text, Iz.EqualTo("18 Selected Total"))
+    End Sub
+
+    <Test>
+    Public Sub J15_SQLUpdateAndApplyToAll()
+        Dim w = NewBuiltSetup("q.mdb")
+        w.StoreParameters(2)
+        w.SQLUpdate("DieSkip=1, TestOutcome=3 WHERE DieRow=1 OR DieCol=0", 2)
+        w.RestoreParameters(2)
+        Assert.That(w.Blocks(2).DieON(New Point(0, 0)), Iz.False)
+        Assert.That(w.Blocks(2).DieON(New Point(0, 1)), Iz.True)
+        Assert.That(w.Blocks(2).TestOutcome(New Point(1, 1)), Iz.EqualTo(3))
+        Assert.That(w.Blocks(1).DieON(New Point(0, 0)), Iz.True)
+        w.ApplySelToAllBlocks(2, False)
+        Assert.That(w.Blocks(5).DieON(New Point(1, 1)), Iz.False)
+        Assert.That(w.Blocks(5).TestOutcome(New Point(1, 1)), Iz.EqualTo(0))
+        Assert.That(w.Blocks(0).DieON(New Point(1, 1)), Iz.True)
+        w.ApplySelToAllBlocks(2, True)
+        Assert.That(w.Blocks(5).TestOutcome(New Point(1, 1)), Iz.EqualTo(3))
+    End Sub
+
+    <Test>
+    Public Sub J4_FindNextEnabledSlider_SkipsDisabledTestedAndParentBlocks()
+        Dim w = NewBuiltSetup("n.mdb")
+        Dim b, x, y As Short
+        w.Blocks(1).DieON(New Point(0, 0)) = False
+        w.Blocks(1).TestOutcome(New Point(0, 1)) = 1
+        Assert.That(w.FindNextEnabledSlider(b, x, y), Iz.True)
+        Assert.That({b, x, y}, Iz.EqualTo({1S, 1S, 0S}))
+        w.ProductionOrder = clsWaferDesc.ProdOrder.ColThenRow
+        b = 0
+        Assert.That(w.FindNextEnabledSlider(b, x, y), Iz.True)
+        Assert.That({b, x, y}, Iz.EqualTo({1S, 1S, 0S}))
+        ' Block 1 done, block 2 switched off in its parent: the search goes on to block 3.
+        w.Blocks(1).TestOutcome(New Point(1, 0)) = 2
+        w.Blocks(1).TestOutcome(New Point(1, 1)) = 2
+        w.Blocks(0).DieON(New Point(0, 1)) = False
+        b = 1
+        Assert.That(w.FindNextEnabledSlider(b, x, y), Iz.True)
+        Assert.That({b, x, y}, Iz.EqualTo({3S, 0S, 0S}))
+        w.ResetTestoutcomes()
+        Assert.That(w.Blocks(1).TestOutcome(New Point(1, 0)), Iz.EqualTo(0))
+        b = 7
+        Assert.That(w.FindNextEnabledSlider(b, x, y), Iz.False)
+    End Sub
+
+    <Test>
+    Public Sub J3_MechDriverSetup_ListsAndOpensByUserBlockName()
+        Dim w = NewBuiltSetup("m.mdb")
+        w.Blocks(0).DieON(New Point(0, 0)) = False
+        w.StoreParameters(-1)
+        w.CloseDbase()
+        Dim drv As New Driver
+        Dim names() As String = Nothing
+        drv.GetMechDriverBlockNames(w.SetupName, names)
+        Assert.That(names, Iz.EqualTo({"R(1-2)S", "R(1-3)S", "R(2-1)S", "R(2-2)S", "R(2-3)S"}))
+        Dim ok As Boolean
+        drv.OpenMechDriverSetup(w.SetupName, 0, "R(2-2)S", ok)
+        Assert.That(ok, Iz.True)
+        Assert.That(ModMain.objProber.CurrentBlock, Iz.EqualTo(5))
+        Assert.That(ModMain.objTester.WaferSetupFile, Iz.EqualTo(w.SetupName))
+    End Sub
+
+    <Test>
+    Public Sub DieXYPosition_OfChildBlock_SubtractsParentPosition()
+        Dim w = NewBuiltSetup("p.mdb")
+        With w.GetWaferStructure(0, "Bar")
+            .ColRefOffset = 1000 : .RowRefOffset = 2000 : .ColPitch = 500 : .RowPitch = 300
+        End With
+        With w.GetWaferStructure(0, "Sl")
+            .ColRefOffset = 10 : .RowRefOffset = 20 : .ColPitch = 50 : .RowPitch = 30 : .ColRef = 1 : .RowRef = 1
+        End With
+        Dim sx = ModMain.ProbeStepXDirection, sy = ModMain.ProbeStepYDirection
+        ModMain.ProbeStepXDirection = 1
+        ModMain.ProbeStepYDirection = 1
+        Dim pt As PointF
+        w.Blocks(6).DieXYPosition(New Point(1, 0), pt) ' block at parent die (1, 2)
+        ModMain.ProbeStepXDirection = sx
+        ModMain.ProbeStepYDirection = sy
+        ' X: 10 - 50*1 + 0*50 - (1000 + 2*500); Y: 20 - 30*1 + 1*30 - (2000 + 1*300)
+        Assert.That(pt, Iz.EqualTo(New PointF(-2040, -2280)))
+    End Sub
+End Class
