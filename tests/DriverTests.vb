@@ -47,6 +47,22 @@ Public Class DriverTests
     End Sub
 
     <Test>
+    Public Sub MainMenuItems_OpenTheirFormsWithoutAnError()
+        Dim drv As Driver = StartAddIn()
+        drv.ShowUserMenu()
+        With gfrmMain
+            For Each item As ToolStripMenuItem In { .mnuDescribeWafer, .mnuDiagnostics, .mnuDieMap, .mnuProbeCardAlign, .mnuProbeCardLayout,
+                                                    .mnuProberInterface, .mnuProbeTipClean, .mnuSetup, .mnuTesterOptions}
+                item.PerformClick()
+            Next
+        End With
+        For Each f As Form In {gFrmWaferDescr, gFrmDiag, gFrmWaferSM, gfrmPCAlign, gfrmProbeCard, gFrmProberInterface, gfrmProbeTipClean, gFrmWaferSetup, gfrmTesterOpt}
+            Assert.That(f.Visible, [Is].True, f.Name)
+        Next
+        Assert.That(Host.Messages, [Is].Empty)
+    End Sub
+
+    <Test>
     Public Sub MissingSetupFile_CancelTakesTheGenericSetup()
         KeepingSettings(
             Sub()
