@@ -26,10 +26,10 @@ Namespace NationalInstruments.NI4882
         Const Slots As Integer = 25                                 ' wafers in cassette 1
         Const LoadTimeMs As Integer = 1500                          ' load and align takes this long
 
-        Private posX As Double = CenterX, posY As Double = CenterY
+        Private posX, posY As Double            ' stage position (um)
         Private zPos As Integer                 ' chuck height (um); in contact at contactZ or above
         Private contactZ As Integer = 150
-        Private stopped As Boolean = True       ' False = probe state
+        Private stopped As Boolean              ' False = probe state
         Private onChuck As Integer              ' slot of the wafer on the chuck, 0 = none
         Private nextSlot As Integer = 1
         Private lotNumber As Integer = 1
