@@ -28,22 +28,22 @@ Public Class DriverTests
         qst.LoadOption(drv)
         drv.Initialize3("", qst)
 
-        Assert.That(qst.Messages, [Is].Empty)
-        Assert.That(drv.Initialized, [Is].True)
+        Assert.That(qst.Messages, Iz.Empty)
+        Assert.That(drv.Initialized, Iz.True)
         Assert.That(note.Seen, Does.Contain("Connecting to DRAVOFEN Prober"))
         Assert.That(objWaferDesc.SetupName, Does.EndWith("generic.mdb"))
-        Assert.That(objProber.RefDieAcquired, [Is].True)
+        Assert.That(objProber.RefDieAcquired, Iz.True)
     End Sub
 
     <Test>
     Public Sub ShowUserMenu_ShowsTheMainFormAndDiagnosticsOpen()
         Dim drv As Driver = StartAddIn()
         drv.ShowUserMenu()
-        Assert.That(gfrmMain.Visible, [Is].True)
+        Assert.That(gfrmMain.Visible, Iz.True)
         Assert.That(gfrmMain.Text, Does.Contain("generic"))
         drv.ShowDiagnostics()
-        Assert.That(gFrmDiag.Visible, [Is].True)
-        Assert.That(Host.Messages, [Is].Empty)
+        Assert.That(gFrmDiag.Visible, Iz.True)
+        Assert.That(Host.Messages, Iz.Empty)
     End Sub
 
     <Test>
@@ -57,9 +57,9 @@ Public Class DriverTests
             Next
         End With
         For Each f As Form In {gFrmWaferDescr, gFrmDiag, gFrmWaferSM, gfrmPCAlign, gfrmProbeCard, gFrmProberInterface, gfrmProbeTipClean, gFrmWaferSetup, gfrmTesterOpt}
-            Assert.That(f.Visible, [Is].True, f.Name)
+            Assert.That(f.Visible, Iz.True, f.Name)
         Next
-        Assert.That(Host.Messages, [Is].Empty)
+        Assert.That(Host.Messages, Iz.Empty)
     End Sub
 
     <Test>
@@ -87,23 +87,23 @@ Public Class DriverTests
         Dim blk As clsBlock = objWaferDesc.Blocks(0)
         For r As Integer = 0 To blk.About.Rows - 1
             For c As Integer = 0 To blk.About.Columns - 1
-                Assert.That(blk.TestOutcome(New Point(r, c)), [Is].EqualTo(7), "die " & r & "," & c)
+                Assert.That(blk.TestOutcome(New Point(r, c)), Iz.EqualTo(7), "die " & r & "," & c)
             Next
         Next
-        Assert.That(Host.QuasiParameters.BreakProduction, [Is].True)
+        Assert.That(Host.QuasiParameters.BreakProduction, Iz.True)
         Dim results = Host.StaticTests.Results
-        Assert.That(results.GetResult(0, "Wafer ID"), [Is].EqualTo(objProber.waferPartID))
-        Assert.That(results.GetResult(0, "Real Block"), [Is].EqualTo("0000"))
-        Assert.That(results.GetResult(0, "User Row"), [Is].Not.Empty)
-        Assert.That(Host.Messages, [Is].Empty)
+        Assert.That(results.GetResult(0, "Wafer ID"), Iz.EqualTo(objProber.waferPartID))
+        Assert.That(results.GetResult(0, "Real Block"), Iz.EqualTo("0000"))
+        Assert.That(results.GetResult(0, "User Row"), Iz.Not.Empty)
+        Assert.That(Host.Messages, Iz.Empty)
     End Sub
 
     <Test>
     Public Sub OpenSetupFileTerminate_RegistersTheSliderInfoTestOnce()
         Dim drv As Driver = StartAddIn()
         drv.OpenSetupFileTerminate("", Nothing)
-        Assert.That(Host.StaticTests.ColnonPreampTests.Count, [Is].EqualTo(1))
-        Assert.That(Host.StaticTests.ColnonPreampTests(1).ID, [Is].EqualTo("Slider Info"))
+        Assert.That(Host.StaticTests.ColnonPreampTests.Count, Iz.EqualTo(1))
+        Assert.That(Host.StaticTests.ColnonPreampTests(1).ID, Iz.EqualTo("Slider Info"))
         Assert.That(Host.StaticTests.ResultNames, Does.Contain("Wafer Temp"))
     End Sub
 
@@ -115,10 +115,10 @@ Public Class DriverTests
                 Dim qst As Quasi97.Application = Host
                 objTester.WaferMapNumber = 3
                 drv.Terminate()
-                Assert.That(qst.Barx2G3Parameters.SkipProbeCardRead, [Is].False)
-                Assert.That(qst.OptionsParameters.DisableHdSelectRestore, [Is].False)
-                Assert.That(qst.StaticTests.ColnonPreampTests.Count, [Is].EqualTo(0))
-                Assert.That(gfrmMain.IsDisposed, [Is].True)
+                Assert.That(qst.Barx2G3Parameters.SkipProbeCardRead, Iz.False)
+                Assert.That(qst.OptionsParameters.DisableHdSelectRestore, Iz.False)
+                Assert.That(qst.StaticTests.ColnonPreampTests.Count, Iz.EqualTo(0))
+                Assert.That(gfrmMain.IsDisposed, Iz.True)
                 Assert.That(File.ReadAllText(Path.Combine(DataFolder, "DRAVOFENSetup.xml")), Does.Contain("<WaferMapNumber>3</WaferMapNumber>"))
             End Sub)
     End Sub
@@ -135,10 +135,10 @@ Public Class DriverTests
                 objProber.BrokenBarXPitch = 1
                 objTester.AutoLogChange = 0
                 objTester.MapHeadsToCH1 = False
-                Assert.That(objTester.RestoreParameters(), [Is].True)
-                Assert.That(objProber.BrokenBarXPitch, [Is].EqualTo(250.5))
-                Assert.That(objTester.AutoLogChange, [Is].EqualTo(20))
-                Assert.That(objTester.PrbBothChannels, [Is].True)
+                Assert.That(objTester.RestoreParameters(), Iz.True)
+                Assert.That(objProber.BrokenBarXPitch, Iz.EqualTo(250.5))
+                Assert.That(objTester.AutoLogChange, Iz.EqualTo(20))
+                Assert.That(objTester.PrbBothChannels, Iz.True)
             End Sub)
     End Sub
 
@@ -149,11 +149,11 @@ Public Class DriverTests
                 StartAddIn()
                 File.Delete(Path.Combine(DataFolder, "DRAVOFENSetup.xml"))
                 File.WriteAllText(Path.Combine(DataFolder, "DRAVOFENSetup.ini"), "[Options]" & vbLf & "GPIBAddress=7" & vbLf & "AutoLogChange=1A" & vbLf & "[Broken Bar]" & vbLf & "NumSliders=12" & vbLf)
-                Assert.That(objTester.RestoreParameters(), [Is].True)
-                Assert.That(objTester.GPIBaddress, [Is].EqualTo(7))
-                Assert.That(objTester.AutoLogChange, [Is].EqualTo(26))
-                Assert.That(objProber.BrokenBarNumSliders, [Is].EqualTo(12))
-                Assert.That(File.Exists(Path.Combine(DataFolder, "DRAVOFENSetup.xml")), [Is].True)
+                Assert.That(objTester.RestoreParameters(), Iz.True)
+                Assert.That(objTester.GPIBaddress, Iz.EqualTo(7))
+                Assert.That(objTester.AutoLogChange, Iz.EqualTo(26))
+                Assert.That(objProber.BrokenBarNumSliders, Iz.EqualTo(12))
+                Assert.That(File.Exists(Path.Combine(DataFolder, "DRAVOFENSetup.xml")), Iz.True)
             End Sub)
     End Sub
 
@@ -164,8 +164,8 @@ Public Class DriverTests
                 StartAddIn()
                 File.Delete(Path.Combine(DataFolder, "DRAVOFENSetup.xml"))
                 objTester.GPIBaddress = 9
-                Assert.That(objTester.RestoreParameters(), [Is].False)
-                Assert.That(objTester.GPIBaddress, [Is].EqualTo(9))
+                Assert.That(objTester.RestoreParameters(), Iz.False)
+                Assert.That(objTester.GPIBaddress, Iz.EqualTo(9))
                 Assert.That(Host.Messages(Host.Messages.Count - 1), Does.Contain("was not found"))
             End Sub)
     End Sub

@@ -145,4 +145,46 @@ Public Class FormsTests
         ModMain.objVideo.ShowControlWindow()
         Assert.That(ModMain.QST.Messages, Iz.Empty)
     End Sub
+
+    <Test>
+    Public Sub J18_ProbeCardAlign_XStepsMoveTheStageAndBack()
+        Dim x0, y0 As Single
+        ModMain.objProber.HandleUnproccessedSRQs()
+        Assert.That(ModMain.objProber.Start(), Iz.True)
+        ModMain.objProber.GetXYCoordinates(x0, y0)
+        GShowForm(ModMain.gfrmPCAlign, GetType(frmProbeCardAlign))
+        With ModMain.gfrmPCAlign
+            .txtXStep.Text = "500"
+            Click(._CmdMoveX_0)
+            Assert.That(Math.Abs(CSng(.txtXPos.Text) - x0), Iz.EqualTo(500).Within(0.5))
+            Click(._CmdMoveX_1)
+            Assert.That(CSng(.txtXPos.Text), Iz.EqualTo(x0).Within(0.5))
+            Assert.That(CSng(.txtYPos.Text), Iz.EqualTo(y0).Within(0.5))
+        End With
+        Assert.That(ModMain.QST.Messages, Iz.Empty)
+    End Sub
+
+    <Test>
+    Public Sub J20_ProbeTipClean_CleansAtTheTouchdownCountOnlyWhenOnInTests()
+        With ModMain.objProber
+            .HandleUnproccessedSRQs()
+            .ProbeTipCleanEnabled = True
+            .ProbeTipCleanOnTouchdowns = True
+            .ProbeTipCleanEveryNTouchdowns = 2
+            .ProbeTipCleanType = ClsDRAVOFENProberUF300.PTCleanTypes.ctBrush
+            .ProbeTipCleanTouchdownCount = 1
+            Try
+                .ProbeTipCleanEnabledInTests = False
+                Assert.That(.IncProbeTipCleanCounter(True), Iz.False)
+                Assert.That(.ProbeTipCleanTouchdownCount, Iz.EqualTo(2))
+                .ProbeTipCleanEnabledInTests = True
+                Assert.That(.IncProbeTipCleanCounter(True), Iz.True)
+                Assert.That(.ProbeTipCleanTouchdownCount, Iz.EqualTo(0))
+                Assert.That(ModMain.QST.Messages, Iz.Empty)
+            Finally
+                .ProbeTipCleanEnabled = False
+                .ProbeTipCleanEnabledInTests = False
+            End Try
+        End With
+    End Sub
 End Class
