@@ -251,18 +251,19 @@ Public Class clsWaferDesc
     ''' </summary>
     Public Sub ApplySelToAllBlocks(ByVal BlockIndex As Short, ByVal Outcomes As Boolean)
         Dim src As clsBlock = Blocks(BlockIndex)
+        Dim outcomeMap(src.About.Rows - 1, src.About.Columns - 1) As Short
+        src.GetTestMap(outcomeMap)
         For Each blk In Blocks
             If blk IsNot src And blk.About Is src.About Then
-                For r = 0 To src.About.Rows - 1
-                    For c = 0 To src.About.Columns - 1
-                        Dim p As New Point(r, c)
-                        If Outcomes Then
-                            blk.TestOutcome(p) = src.TestOutcome(p)
-                        Else
-                            blk.DieON(p) = src.DieON(p)
-                        End If
+                If Outcomes Then
+                    blk.SetTestMap(outcomeMap)
+                Else
+                    For r = 0 To src.About.Rows - 1
+                        For c = 0 To src.About.Columns - 1
+                            blk.DieON(New Point(r, c)) = src.DieON(New Point(r, c))
+                        Next
                     Next
-                Next
+                End If
             End If
         Next
     End Sub
@@ -389,7 +390,6 @@ Public Class clsWaferDesc
             For Each row As DataRow In Exec("SELECT * FROM MapFile ORDER BY rowid").Rows
                 MapFileList.Add(New MapFList With {.Id = row("Id"), .XLoc = row("XLoc"), .YLoc = row("YLoc")})
             Next
-            Blocks = {}
             BuildWaferMap()
             For b = 0 To Blocks.Length - 1
                 RestoreDies(b)

@@ -110,11 +110,7 @@ Namespace NationalInstruments.NI4882
         End Function
 
         Public Function SerialPoll(ByVal address As Address) As SerialPollFlags
-            Dim p As Prober = ListenerAt(address.PrimaryAddress)
-            If p Is Nothing Then
-                mStatus = GpibStatusFlags.Error
-                Throw New GpibException(GpibError.NoListeners, "No listener at GPIB address " & address.ToString())
-            End If
+            Dim p As Prober = RequireListener(address.PrimaryAddress, mStatus)
             mStatus = 0
             Return CType(p.TakeStatus(), SerialPollFlags)
         End Function
@@ -147,14 +143,8 @@ Namespace NationalInstruments.NI4882
             Return mStatus
         End Function
 
-        ' The device at this address, or a GpibException (no listeners) as the bus gives.
         Private Function Listener() As Prober
-            Dim p As Prober = ListenerAt(mPrimary)
-            If p Is Nothing Then
-                mStatus = GpibStatusFlags.Error
-                Throw New GpibException(GpibError.NoListeners, "No listener at GPIB address " & mPrimary.ToString())
-            End If
-            Return p
+            Return RequireListener(mPrimary, mStatus)
         End Function
 
         Public Sub Write(ByVal data As String)

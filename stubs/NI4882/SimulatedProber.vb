@@ -12,6 +12,17 @@ Namespace NationalInstruments.NI4882
             If primaryAddress = ProberAddress Then Return TheProber
             Return Nothing
         End Function
+
+        ' The device at this address, or a GpibException (no listeners) as the bus gives, with the
+        ' Error flag in the caller's status.
+        Friend Function RequireListener(ByVal primaryAddress As Byte, ByRef status As GpibStatusFlags) As Prober
+            Dim p As Prober = ListenerAt(primaryAddress)
+            If p Is Nothing Then
+                status = GpibStatusFlags.Error
+                Throw New GpibException(GpibError.NoListeners, "No listener at GPIB address " & primaryAddress.ToString())
+            End If
+            Return p
+        End Function
     End Module
 
     ' Stage positions are in um, replies in tenths of um. The die grid has the reference die at the
