@@ -29,6 +29,8 @@ Public Class HostForm
 
     Protected Overrides Sub OnShown(ByVal e As EventArgs)
         MyBase.OnShown(e)
+        ' The station has the video installed: its "AlignVideo" option is configured before the add-in starts.
+        QST.HOptionManager.AddModule("vdMatrox9Opt.Driver", "*", "AlignVideo", "")
         QST.LoadOption(AddIn)
         AddIn.Initialize3("", QST)
         AddIn.OpenSetupFileTerminate("", Nothing)

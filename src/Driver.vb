@@ -848,7 +848,7 @@ Public Class Driver
                     ' NeedToMove forces the first move of the run even when the start head equals
                     ' the die coordinate.
                     NeedToMove = True
-                    If objWaferDesc.ProductionOrder = clsWaferDesc.ProdOrder.ColThenRow Or objProber.BrokenBar Then
+                    If objWaferDesc.ProductionOrder = clsWaferDesc.ProdOrder.RowThenCol Or objProber.BrokenBar Then
                         QST.QuasiParameters.CurrentHead = ydie
                     Else
                         QST.QuasiParameters.CurrentHead = xdie
@@ -931,6 +931,10 @@ Public Class Driver
             gfrmPCAlign.Close()
             gfrmTesterOpt.Close()
             gfrmProbeCardChange.Close()
+            gfrmProbeCard.Close()
+            gFrmProberInterface.Close()
+            gfrmProbeTipClean.Close()
+            gfrmBarSetup.Close()
             objWaferDesc.CloseDbase()
             objTester.StoreParameters()
             objProber.VideoRef = Nothing

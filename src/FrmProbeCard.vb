@@ -80,7 +80,9 @@ Friend Class FrmProbeCard
             End If
         Next
 
-        ' The same table is rebuilt on every apply.
+        ' The same table is rebuilt on every apply. The grid is unbound first, as setting the same
+        ' DataSource again does not rebind it.
+        grdProbeLayout.DataSource = Nothing
         ProbeLayoutXAR.Rows.Clear()
         ProbeLayoutXAR.Columns.Clear()
 

@@ -131,7 +131,7 @@ Friend Class frmProbeCardAlign
 
     End Sub
 	
-    Private Sub cmbUPDown_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbUPDown.TextChanged
+    Private Sub cmbUPDown_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbUPDown.SelectedIndexChanged
         Try
             If FrontEndBoard Is Nothing Then Exit Sub
             ' Index 0 ("none") leaves the board as it is. 2PT changes only MuxAddr, so SliderType

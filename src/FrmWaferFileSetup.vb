@@ -12,6 +12,7 @@ Public Class FrmWaferFileSetup
     Dim TestFile As String
     Public RefXDieLoc As Single = 0.0#
     Public RefYDieLoc As Single = 0.0#
+    Public RefDieName As String = ""
     Public strdata As List(Of clsWaferDesc.MapFList) = New List(Of clsWaferDesc.MapFList)
     Private Sub BtnLoadFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnLoadFile.Click
         Dim DieMapFile As New OpenFileDialog
@@ -48,6 +49,7 @@ Public Class FrmWaferFileSetup
             If indieData.Contains("REFDIE") = True Then
                 diedatastr = Split(s.ReadLine, ":")
                 GrpBxDie2.Text = "Reference Die : " & diedatastr(1).ToString
+                RefDieName = diedatastr(1).ToString
                 diedatastr = Split(s.ReadLine, ":")
                 TxtBxRefDieXLoc.Text = diedatastr(1).ToString
                 RefXDieLoc = diedatastr(1).ToString
@@ -131,6 +133,7 @@ Public Class FrmWaferFileSetup
         If LstBxDieData.SelectedItem IsNot Nothing AndAlso LstBxDieData.SelectedItem.ToString <> "" Then
             dieline = Split(LstBxDieData.SelectedItem.ToString, ",")
             GrpBxDie2.Text = "Reference Die : " & dieline(0).ToString
+            RefDieName = dieline(0).ToString
             TxtBxRefDieXLoc.Text = dieline(1).ToString
             TxtBxRefDieYLoc.Text = dieline(2).ToString
             RefXDieLoc = dieline(1).ToString
@@ -144,6 +147,11 @@ Public Class FrmWaferFileSetup
     Private Sub BtnBuildMap_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnBuildMap.Click
         Dim i As Single
 
+        ' Map-file mode places the dies at their file positions, relative to the reference die.
+        objWaferDesc.LoadMapFromFile = True
+        objWaferDesc.lnRefDieXLoc = RefXDieLoc
+        objWaferDesc.lnRefDieYLoc = RefYDieLoc
+        objWaferDesc.lnRefDieName = RefDieName
         For i = 0 To objWaferDesc.NumberOfStructures
             objWaferDesc.RemoveWFStructure(CShort(i), "")
         Next

@@ -270,11 +270,23 @@ Public Class clsWaferDesc
 #End Region
 
 #Region "Storage"
+    ''' <summary>
+    ''' A file that is not a setup throws, and the open setup (name and connection) stays.
+    ''' </summary>
     Public Sub SetDBase(ByVal FileName As String)
+        Dim NewDb As New SqliteConnection("Data Source=" & FileName.Replace("\"c, IO.Path.DirectorySeparatorChar) & ";FailIfMissing=True")
+        Try
+            NewDb.Open()
+            Using cmd As New SqliteCommand("SELECT COUNT(*) FROM Wafer", NewDb)
+                cmd.ExecuteScalar()
+            End Using
+        Catch
+            NewDb.Dispose()
+            Throw
+        End Try
         Db?.Close()
         mSetupName = FileName
-        Db = New SqliteConnection("Data Source=" & FileName.Replace("\"c, IO.Path.DirectorySeparatorChar) & ";FailIfMissing=True")
-        Db.Open()
+        Db = NewDb
     End Sub
 
     Public Sub CloseDbase()

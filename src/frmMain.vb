@@ -79,6 +79,7 @@ Friend Class frmMain
             objProber.BrokenBar = chkBrokenBar.Checked
             fmeBrokenBar.Visible = objProber.BrokenBar
             If objProber.BrokenBar Then
+                fmeBrokenBar.BringToFront()
                 GShowForm(gfrmBarSetup, GetType(frmBarSetup))
             End If
         Catch ex As System.Exception
@@ -310,6 +311,7 @@ Friend Class frmMain
 
             'check test temperature and probecard alignment temperature to warn the user
             'that he should realign the probecard
+            CurrTemp = objProber.GetWaferTemp()
             If CurrTemp > 50 Then
                 Msg = "Did you align probecard at temperature " & CurrTemp.ToString("F2") & Chr(186) & "C"
                 MsgStyle = MsgBoxStyle.YesNo
@@ -594,6 +596,7 @@ Friend Class frmMain
             txtYSliderBarPitch.Text = objProber.BrokenBarYPitch
             chkArc.Checked() = objProber.BrokenBarArc
             txtArcRadius.Text = objProber.BrokenBarRadius
+            txtSlidersNumber.Text = objProber.BrokenBarNumSliders
 
             ' Each restored Checked value raises its CheckedChanged handler only when it differs
             ' from the current state.

@@ -108,6 +108,7 @@ Friend Class frmTesterOptions
             Me.chkPreProbe.Checked = objTester.PreProbe
             Me.txtPreprobeYOffset.Text = CStr(objTester.preprobeYOffset)
             Me.txtPreprobeXOffset.Text = CStr(objTester.preprobeXOffset)
+            Me.txtDelaymS.Text = CStr(objTester.preprobedelay)
             Me.TxtProbeTimes.Text = CStr(objTester.PreProbeNumberofTimes)
             Me.txtWaferSetupFile.Text = objTester.WaferSetupFile
             Me.txtVideoDriver.Text = objTester.VideoDriver

@@ -314,7 +314,7 @@ Friend Class frmWaferSliderMap
         With objWaferDesc
             BlockNum = PrevIndex
             CurBlkRow = CShort(grdDieMap.CurrentCell.RowIndex)
-            CurBlkCol = CShort(grdDieMap.CurrentCell.ColumnIndex + 1)
+            CurBlkCol = CShort(grdDieMap.CurrentCell.ColumnIndex)
             strDie = DieMapXAR.Rows(CurBlkRow)(0).ToString
             strCol = grdDieMap.Columns(CurBlkCol).HeaderText
             objWaferDesc.GetRealFromUserSTR(strDie, strCol, CurBlkRow, CurBlkCol, .Blocks(BlockNum).BlockName)
@@ -656,9 +656,13 @@ Friend Class frmWaferSliderMap
         If grdDieMap.CurrentCell Is Nothing Then Exit Sub
         Dim row = CShort(grdDieMap.CurrentCell.RowIndex)
         Dim col = CShort(grdDieMap.CurrentCell.ColumnIndex)
-        ' The row label and column header are user names passed as row and column, so both must
-        ' convert to Short. Column 0 is the label and is skipped.
-        If col > 0 And row >= 0 Then ShowWafPos(PrevIndex, DieMapXAR.Rows(row)(0), CShort(grdDieMap.Columns(col).HeaderText))
+        Dim realRow, realCol As Short
+        ' The row label and column header are user names, turned into the real row and column.
+        ' Column 0 is the label and is skipped.
+        If col > 0 And row >= 0 Then
+            objWaferDesc.GetRealFromUserSTR(DieMapXAR.Rows(row)(0).ToString, grdDieMap.Columns(col).HeaderText, realRow, realCol, objWaferDesc.Blocks(PrevIndex).BlockName)
+            ShowWafPos(PrevIndex, realRow, realCol)
+        End If
     End Sub
 
     ''' <summary>

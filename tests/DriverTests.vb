@@ -83,6 +83,7 @@ Public Class DriverTests
         Host.TestSequencer.TestObjNet.colResults(0).PASSLIST.Add(5)
 
         Host.QuasiParameters.Start = True
+        WaitForRun()
 
         Dim blk As clsBlock = objWaferDesc.Blocks(0)
         For r As Integer = 0 To blk.About.Rows - 1

@@ -21,6 +21,15 @@ Module TestHost
         End Get
     End Property
 
+    ' Pumps the UI thread's messages until the started run, and every restart it arms, has ended.
+    Public Sub WaitForRun()
+        Dim limit As Date = Now.AddSeconds(60)
+        Do While (Host.QuasiParameters.Running Or gfrmMain.tmrRestartTest.Enabled) And Now < limit
+            System.Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        Loop
+    End Sub
+
     ' Runs body with the data folder's settings file as it is now, and puts it back afterwards.
     Public Sub KeepingSettings(ByVal body As Action)
         Dim settings As String = Path.Combine(DataFolder, "DRAVOFENSetup.xml")

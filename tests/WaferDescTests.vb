@@ -24,8 +24,8 @@ Public Class WaferDescTests
     End Sub
 
     ''' <summary>
-    ''' File > New (copy of the template), then Describe Wafer: root "Bar" (2 x 3, prefix R) with
-    ''' child "Sl" (2 x 2, prefix S), Build Wafer Setup.
+    ''' File > New (copy of the template), then Describe Wafer: its block becomes root "Bar" (2 x 3,
+    ''' prefix R), with child "Sl" (2 x 2, prefix S) added, Build Wafer Setup.
     ''' </summary>
     Private Function NewBuiltSetup(ByVal name As String) As clsWaferDesc
         Dim file As String = Path.Combine(Dir, name)
@@ -34,7 +34,7 @@ Public Class WaferDescTests
         ModMain.objWaferDesc = w
         w.SetDBase(file)
         w.RestoreParameters(-1)
-        Dim root = w.AddWFStructure
+        Dim root = w.GetWaferStructure(0, "")
         root.StrName = "Bar" : root.Prefix = "R" : root.Rows = 2 : root.Columns = 3
         Dim child = w.AddWFStructure
         child.StrName = "Sl" : child.Prefix = "S" : child.Rows = 2 : child.Columns = 2 : child.ParentStructure = "Bar"

@@ -7,7 +7,7 @@ Namespace ISIServdotNet
 
     Public Class ADOUtils
 
-        ''' <summary>Returns the item typed as defaultValue; a missing item gives defaultValue, and is added when createMissing.</summary>
+        ''' <summary>Returns the item typed as defaultValue (a fraction as a Double); a missing item gives defaultValue, and is added when createMissing.</summary>
         Public Shared Function GetXMLItem(ByVal ds As DataSet, ByVal table As String, ByVal item As String, ByVal defaultValue As Object, ByVal createMissing As Boolean) As Object
             Dim t As DataTable = ds.Tables(table)
             If t IsNot Nothing AndAlso t.Columns.Contains(item) AndAlso t.Rows.Count > 0 AndAlso Not IsDBNull(t.Rows(0)(item)) Then
@@ -15,6 +15,10 @@ Namespace ISIServdotNet
                 Dim number As Double
                 If TypeOf defaultValue Is Boolean AndAlso Double.TryParse(text, NumberStyles.Float, CultureInfo.InvariantCulture, number) Then
                     Return number <> 0
+                End If
+                ' A fraction under a whole-number default comes back unrounded, so a Single field keeps it (12.5 stays 12.5).
+                If Not TypeOf defaultValue Is String AndAlso Double.TryParse(text, NumberStyles.Float, CultureInfo.InvariantCulture, number) AndAlso number <> Math.Truncate(number) Then
+                    Return number
                 End If
                 Return Convert.ChangeType(text, defaultValue.GetType(), CultureInfo.InvariantCulture)
             End If

@@ -23,6 +23,8 @@ Namespace Quasi97
 
         ' The loaded option whose callbacks the host calls.
         Private mDriver As ihCallBacks
+        ' Posts work to the UI thread's message queue, as the host's own window does.
+        Private ReadOnly mPoster As New Control
 
         Public Sub New()
             QuasiParameters = New clsQuasiParameters(Me)
@@ -48,21 +50,30 @@ Namespace Quasi97
             Return MsgBox(prompt, style, title)
         End Function
 
-        ' One production run over the loaded option's callbacks.
-        Friend Sub RunProduction()
+        ' The start of a production run: whether the loaded option took it.
+        Friend Function StartDevice() As Boolean
             Dim state As Boolean = True
+            QuasiParameters.BreakProduction = False
+            mDriver.StartStopDeviceInitiate(state)
+            mDriver.StartStopDeviceTerminate(state)
+            Return state
+        End Function
+
+        ' Runs work on the UI thread once the caller has returned to the message loop.
+        Friend Sub Post(ByVal work As MethodInvoker)
+            If Not mPoster.IsHandleCreated Then mPoster.CreateControl()
+            mPoster.BeginInvoke(work)
+        End Sub
+
+        ' The cycles of a started run over the loaded option's callbacks, then its stop.
+        Friend Sub RunCycles()
+            Dim state As Boolean
             Dim stopRun As Boolean
             Dim grade As String
             Dim lastHead As Integer
             Dim test As Object
             Dim st As Object
             Dim res As ResultNet
-
-            QuasiParameters.BreakProduction = False
-            mDriver.StartStopDeviceInitiate(state)
-            mDriver.StartStopDeviceTerminate(state)
-            QuasiParameters.mStart = state
-            If Not state Then Exit Sub
 
             For c As Integer = 1 To TestSequencer.Cycles
                 mDriver.ProductionTestEvents_RunTestInitiate()
@@ -142,7 +153,8 @@ Namespace Quasi97
             End Set
         End Property
 
-        ' True runs production (a start asked for during a run follows it); False stops it.
+        ' True starts production: the start callbacks at once, then the cycles on the UI thread after
+        ' the caller has returned (a start asked for during a run follows it); False stops it.
         ' Reads whether the last start was accepted and not stopped.
         Public Property Start() As Boolean
             Get
@@ -155,17 +167,31 @@ Namespace Quasi97
                     mStartAgain = True
                     Exit Property
                 End If
+                mStart = mApp.StartDevice()
+                If Not mStart Then Exit Property
                 mRunning = True
-                Try
-                    Do
-                        mStartAgain = False
-                        mApp.RunProduction()
-                    Loop While mStartAgain
-                Finally
-                    mRunning = False
-                End Try
+                mApp.Post(AddressOf RunStarted)
             End Set
         End Property
+
+        ' True from a taken start until its run has stopped.
+        Public ReadOnly Property Running() As Boolean
+            Get
+                Return mRunning
+            End Get
+        End Property
+
+        Private Sub RunStarted()
+            Try
+                mApp.RunCycles()
+            Finally
+                mRunning = False
+            End Try
+            If mStartAgain Then
+                mStartAgain = False
+                Start = True
+            End If
+        End Sub
 
         Public Property PartReference(ByVal index As Integer) As String
             Get
