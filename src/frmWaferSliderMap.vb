@@ -99,6 +99,8 @@ Friend Class frmWaferSliderMap
             chkBlockEnabled.Checked = objWaferDesc.Blocks(PrevIndex).Enabled
             ' Write the block to the array
             CopyToDieMapXAR(PrevIndex)
+            ' Unbound first: setting the same DataSource again does not bind columns added since.
+            grdDieMap.DataSource = Nothing
             grdDieMap.DataSource = DieMapXAR
             With objWaferDesc.Blocks(PrevIndex)
                 Dim colPtr As Short
@@ -614,11 +616,12 @@ Friend Class frmWaferSliderMap
         End If
     End Sub
 
-    Private Sub grdDieMap_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles grdDieMap.CurrentCellDirtyStateChanged
+    Private Sub grdDieMap_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles grdDieMap.CurrentCellDirtyStateChanged, grdDieMap.CellValueChanged
         ' Checkbox edits are committed at once so the value reaches DieMapXAR and the block
-        ' without leaving the cell.
-        If grdDieMap.CurrentCell IsNot Nothing AndAlso TypeOf grdDieMap.CurrentCell Is DataGridViewCheckBoxCell And grdDieMap.IsCurrentCellDirty = True Then
-            grdDieMap.CommitEdit(DataGridViewDataErrorContexts.Commit)
+        ' without leaving the cell. Where no CurrentCellDirtyStateChanged is raised (Mono), the
+        ' work is done on CellValueChanged, when the grid commits the value.
+        If grdDieMap.CurrentCell IsNot Nothing AndAlso TypeOf grdDieMap.CurrentCell Is DataGridViewCheckBoxCell And (grdDieMap.IsCurrentCellDirty = True Or TypeOf e Is DataGridViewCellEventArgs) Then
+            If grdDieMap.IsCurrentCellDirty Then grdDieMap.CommitEdit(DataGridViewDataErrorContexts.Commit)
             Try
                 Dim c, r, currowIndex, curcolIndex As Short
                 Dim curchked As Boolean

@@ -78,17 +78,20 @@ Public Class DriverTests
     <Test>
     Public Sub ProductionRun_GradesEveryEnabledDieAndRecordsSliderInfo()
         Dim drv As Driver = StartAddIn()
+        Dim blk As clsBlock = objWaferDesc.Blocks(0)
         objProber.TestAllBlocks = 1
         objWaferDesc.ResetTestoutcomes()
+        blk.DieON(New Point(0, 0)) = False
         Host.TestSequencer.TestObjNet.colResults(0).PASSLIST.Add(5)
 
         Host.QuasiParameters.Start = True
+        ' The start has made the run's first move, to the first enabled die.
+        Assert.That(objProber.CurDieVector, Iz.EqualTo(New Point(0, 1)))
         WaitForRun()
 
-        Dim blk As clsBlock = objWaferDesc.Blocks(0)
         For r As Integer = 0 To blk.About.Rows - 1
             For c As Integer = 0 To blk.About.Columns - 1
-                Assert.That(blk.TestOutcome(New Point(r, c)), Iz.EqualTo(7), "die " & r & "," & c)
+                Assert.That(blk.TestOutcome(New Point(r, c)), Iz.EqualTo(If(r + c = 0, 0, 7)), "die " & r & "," & c)
             Next
         Next
         Assert.That(Host.QuasiParameters.BreakProduction, Iz.True)
@@ -109,13 +112,25 @@ Public Class DriverTests
     End Sub
 
     <Test>
-    Public Sub Terminate_SavesSettingsAndRestoresTheHostFlags()
+    Public Sub Terminate_SavesSettingsRestoresTheHostFlagsAndClosesTheForms()
         KeepingSettings(
             Sub()
                 Dim drv As Driver = StartAddIn()
                 Dim qst As Quasi97.Application = Host
                 objTester.WaferMapNumber = 3
+                drv.ShowUserMenu()
+                With gfrmMain
+                    For Each item As ToolStripMenuItem In { .mnuProbeCardLayout, .mnuProberInterface, .mnuProbeTipClean}
+                        item.PerformClick()
+                    Next
+                    .chkBrokenBar.Checked = True
+                End With
+                Dim forms() As Form = {gfrmProbeCard, gFrmProberInterface, gfrmProbeTipClean, gfrmBarSetup}
                 drv.Terminate()
+                objProber.BrokenBar = False
+                For Each f As Form In forms
+                    Assert.That(f.Visible, Iz.False, f.Name)
+                Next
                 Assert.That(qst.Barx2G3Parameters.SkipProbeCardRead, Iz.False)
                 Assert.That(qst.OptionsParameters.DisableHdSelectRestore, Iz.False)
                 Assert.That(qst.StaticTests.ColnonPreampTests.Count, Iz.EqualTo(0))
@@ -140,6 +155,23 @@ Public Class DriverTests
                 Assert.That(objProber.BrokenBarXPitch, Iz.EqualTo(250.5))
                 Assert.That(objTester.AutoLogChange, Iz.EqualTo(20))
                 Assert.That(objTester.PrbBothChannels, Iz.True)
+            End Sub)
+    End Sub
+
+    <Test>
+    Public Sub Settings_AFractionSavedIsRestoredAtTheNextStart()
+        KeepingSettings(
+            Sub()
+                StartAddIn()
+                objTester.preprobeXOffset = 12.5
+                objTester.MagnetOverheatResThreshold = 3.7
+                objTester.StoreParameters()
+                objTester.preprobeXOffset = 0
+                StartAddIn()
+                Assert.That(objTester.preprobeXOffset, Iz.EqualTo(12.5))
+                Assert.That(objTester.MagnetOverheatResThreshold, Iz.EqualTo(3.7).Within(0.0001))
+                Assert.That(objWaferDesc.SetupName, Does.EndWith("generic.mdb"))
+                Assert.That(Host.Messages, Iz.Empty)
             End Sub)
     End Sub
 

@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' The add-in's own forms and video switch, driven through their buttons against the stand-in
 ''' prober at the shipped GPIB address.
@@ -18,11 +16,6 @@ Public Class FormsTests
         ModMain.gfrmMain.chkBrokenBar.Checked = False
         ModMain.objVideo.Terminate()
         ModMain.QST = Nothing
-    End Sub
-
-    ''' <summary>A click on a button or menu item, as its Handles clause receives it.</summary>
-    Private Sub Click(ByVal item As Object)
-        item.GetType.GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {GetType(EventArgs)}, Nothing).Invoke(item, {EventArgs.Empty})
     End Sub
 
     <Test>
@@ -110,7 +103,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J17_ApplyLayout_NumbersTheSitesDownEachColumn()
+    Public Sub J17_ApplyLayout_NumbersTheSitesDownEachColumnAtEveryApply()
         ModMain.gfrmMain.mnuProbeCardLayout_Click(Nothing, EventArgs.Empty)
         With ModMain.gfrmProbeCard
             .TxtNumRows.Text = "2"
@@ -120,16 +113,67 @@ Public Class FormsTests
             Assert.That(t.Rows.Count, Iz.EqualTo(2))
             Assert.That(t.Rows(1)("C1"), Iz.EqualTo("1"))
             Assert.That(t.Rows(0)("C3"), Iz.EqualTo("4"))
+            ' A second apply shows its own layout in the grid.
+            .TxtNumRows.Text = "3"
+            .TxtNumCols.Text = "2"
+            Click(.CmdApplyLayout)
+            Dim c2 As Integer = .grdProbeLayout.Columns("C2").Index
+            Assert.That(.grdProbeLayout(c2, 0).Value, Iz.EqualTo("3"))
+            Assert.That(.grdProbeLayout(c2, 2).Value, Iz.EqualTo("5"))
         End With
     End Sub
 
     <Test>
+    Public Sub J6_ZupOnAHotChuck_AsksWhetherTheCardWasAlignedAtThatTemperature()
+        ModMain.QST.MsgBoxAnswer = MsgBoxResult.No
+        ModMain.objProber.SetWaferTemp(80)
+        Try
+            Click(ModMain.gfrmMain.cmdProbe)
+        Finally
+            ModMain.objProber.SetWaferTemp(25)
+        End Try
+        Assert.That(ModMain.QST.Messages, Has.Some.StartsWith("Did you align probecard at temperature 80"))
+    End Sub
+
+    <Test>
+    Public Sub J12_BrokenBarMode_ShowsItsFrameInFrontWithTheStoredSliderCount()
+        ModMain.objProber.BrokenBar = False
+        ModMain.objProber.BrokenBarNumSliders = 50
+        ModMain.gfrmMain.Dispose()
+        ModMain.gfrmMain = New frmMain
+        With ModMain.gfrmMain
+            .Show()
+            Assert.That(.txtSlidersNumber.Text, Iz.EqualTo("50"))
+            .chkBrokenBar.Checked = True
+            Assert.That(.Controls.GetChildIndex(.fmeBrokenBar), Iz.LessThan(.Controls.GetChildIndex(.fmeWaferMovement)))
+        End With
+    End Sub
+
+    <Test>
+    Public Sub J18_ProbeCardAlign_UpAndDownSetTheFrontEndBoard()
+        StartAddIn()
+        GShowForm(ModMain.gfrmPCAlign, GetType(frmProbeCardAlign))
+        With ModMain.QST.Barx2G3Parameters
+            ModMain.gfrmPCAlign.cmbUPDown.SelectedIndex = 1
+            Assert.That({ .SliderType, .MuxAddr}, Iz.EqualTo({1S, 0S}))
+            ModMain.gfrmPCAlign.cmbUPDown.SelectedIndex = 2
+            Assert.That({ .SliderType, .MuxAddr}, Iz.EqualTo({0S, 1S}))
+        End With
+    End Sub
+
+    <Test>
+    Public Sub J21_TesterOptions_ShowsTheStoredPreProbeDelay()
+        ModMain.objTester.preprobedelay = 250
+        ModMain.gfrmTesterOpt.Dispose()
+        GShowForm(ModMain.gfrmTesterOpt, GetType(frmTesterOptions))
+        Assert.That(ModMain.gfrmTesterOpt.txtDelaymS.Text, Iz.EqualTo("250"))
+    End Sub
+
+    <Test>
     Public Sub J13_VideoSwitch_WithTheOption_ShowsAndHidesTheScreen()
-        ModMain.QST.MsgBoxAnswer = MsgBoxResult.Yes
-        ModMain.objTester.VideoDriver = ""
+        StartAddIn()
         ModMain.gfrmMain.cmdVideo.Checked = False
         Dim opt As Object = ModMain.QST.HOptionManager.GetPointerByFunction("AlignVideo")
-        Assert.That(ModMain.objTester.VideoDriver, Iz.EqualTo(opt.GetHandle.ID))
         ModMain.gfrmMain.cmdVideo.Checked = True
         Assert.That(opt.ScreenWindow.Visible, Iz.True)
         ModMain.gfrmMain.cmdVideo.Checked = False

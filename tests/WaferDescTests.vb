@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 
 ''' <summary>
 ''' Wafer setups made as the program makes them: File > New copies the template, Describe Wafer
@@ -45,6 +46,13 @@ Public Class WaferDescTests
         w.SetDBase(w.SetupName)
         w.RestoreParameters(-1)
         Return w
+    End Function
+
+    ''' <summary>Die Map as the menu opens it, new for the setup now open.</summary>
+    Private Function OpenDieMap() As frmWaferSliderMap
+        ModMain.gFrmWaferSM.Dispose()
+        GShowForm(ModMain.gFrmWaferSM, GetType(frmWaferSliderMap))
+        Return ModMain.gFrmWaferSM
     End Function
 
     <Test>
@@ -107,6 +115,37 @@ Public Class WaferDescTests
         w2.RestoreParameters(-1)
         Assert.That(w2.Blocks(3).DieON(New Point(0, 0)), Iz.True)
         Assert.That(w2.MapCrossRefXAR.Count, Iz.EqualTo(1))
+    End Sub
+
+    <Test>
+    Public Sub J10_NewSetup_HasABlockAndThenOpensWithoutAnError()
+        KeepingSettings(
+            Sub()
+                StartAddIn()
+                ' File > New, as the menu does it; then Open.
+                Dim file As String = Path.Combine(Dir, "new.mdb")
+                ModMain.objWaferDesc = New clsWaferDesc
+                FileCopy(Path.Combine(DataFolder, "wfsetups.mdt"), file)
+                ModMain.objWaferDesc.SetDBase(file)
+                ModMain.objWaferDesc.RestoreParameters(-1)
+                Raise(ModMain.gfrmMain, "OnActivated", EventArgs.Empty)
+                Assert.That(ModMain.objWaferDesc.Blocks.Length, Iz.EqualTo(1))
+                Assert.That(ModMain.gfrmMain.OpenWaferSetup(Path.Combine(DataFolder, "generic.mdb")), Iz.True)
+                Raise(ModMain.gfrmMain, "OnActivated", EventArgs.Empty)
+                Assert.That(Host.Messages, Iz.Empty)
+            End Sub)
+    End Sub
+
+    <Test>
+    Public Sub J10_OpeningAFileThatIsNoSetup_KeepsTheOpenSetup()
+        Dim w = NewBuiltSetup("k.mdb")
+        Dim bad As String = Path.Combine(Dir, "notasetup.mdb")
+        File.WriteAllText(bad, "not a wafer setup")
+        Assert.That(ModMain.gfrmMain.OpenWaferSetup(bad), Iz.False)
+        Assert.That(Host.Messages, Has.Some.Contains("not a database"))
+        Assert.That(w.SetupName, Iz.EqualTo(Path.Combine(Dir, "k.mdb")))
+        w.RestoreParameters(-1)
+        Assert.That(w.Blocks.Length, Iz.EqualTo(7))
     End Sub
 
     <Test>
@@ -175,6 +214,130 @@ Public Class WaferDescTests
         Assert.That(w.Blocks(0).DieON(New Point(1, 1)), Iz.True)
         w.ApplySelToAllBlocks(2, True)
         Assert.That(w.Blocks(5).TestOutcome(New Point(1, 1)), Iz.EqualTo(3))
+    End Sub
+
+    <Test>
+    Public Sub J15_DieMap_ShowsTheEnablesOfTheBlock()
+        Dim w = NewBuiltSetup("e.mdb")
+        w.Blocks(0).DieON(New Point(1, 2)) = False
+        With OpenDieMap().grdDieMap
+            ' Grid column 1 + c is die column c.
+            For r As Integer = 0 To 1
+                For c As Integer = 0 To 2
+                    Assert.That(.Item(1 + c, r).Value, Iz.EqualTo(r <> 1 Or c <> 2), "die " & r & "," & c)
+                Next
+            Next
+        End With
+    End Sub
+
+    <Test>
+    Public Sub J15_DieMap_ACellTickedByHandReachesTheBlock()
+        Dim w = NewBuiltSetup("h.mdb")
+        With OpenDieMap().grdDieMap
+            .CurrentCell = .Item(2, 1)
+            .BeginEdit(False)
+            Raise(ModMain.gFrmWaferSM.grdDieMap, "OnCellContentClick", New DataGridViewCellEventArgs(2, 1))
+            .CurrentCell = .Item(1, 0)
+        End With
+        Assert.That(w.Blocks(0).DieON(New Point(1, 1)), Iz.False)
+        Assert.That(w.Blocks(0).DieON(New Point(0, 0)), Iz.True)
+    End Sub
+
+    <Test>
+    Public Sub J15_DieMap_GoChildOpensTheChildUnderTheCurrentCell()
+        NewBuiltSetup("g.mdb")
+        With OpenDieMap()
+            .grdDieMap.CurrentCell = .grdDieMap(2, 1)
+            Click(.cmdChild)
+            Assert.That(.cmbBlockList.Text, Iz.EqualTo("R(2-2)S"))
+        End With
+    End Sub
+
+    <Test>
+    Public Sub J15_DieMap_PreviewLandsOnTheCurrentDie()
+        Dim w = NewBuiltSetup("v.mdb")
+        With w.GetWaferStructure(0, "Bar")
+            .ColPitch = 20000 : .RowPitch = 20000
+        End With
+        With OpenDieMap()
+            Dim shp As Object = GetType(frmWaferSliderMap).GetProperty("shpRefBlock", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(ModMain.gFrmWaferSM)
+            ' Loading the block shows its die (0, 0), the cell of user row 1, column 1.
+            Dim die00 As New Point(shp.Left, shp.Top)
+            .grdDieMap.CurrentCell = .grdDieMap(2, 1)
+            Assert.That(New Point(shp.Left, shp.Top), Iz.Not.EqualTo(die00))
+            .grdDieMap.CurrentCell = .grdDieMap(1, 0)
+            Assert.That(New Point(shp.Left, shp.Top), Iz.EqualTo(die00))
+        End With
+    End Sub
+
+    <Test>
+    Public Sub J16_WaferSetupBuildMap_PlacesTheFileDiesAroundTheChosenRefDie()
+        NewBuiltSetup("w.mdb")
+        Dim dies As String = Path.Combine(Dir, "dies.txt")
+        File.WriteAllLines(dies, {"REFDIE", "Name:D1", "X:1000", "Y:2000", "DIESTOTEST", "NAME,XLOC,YLOC", "D1,1000,2000", "D2,3000,2500", "D3,5000,4000", "D4,7000,9000"})
+        GShowForm(ModMain.gFrmWaferSetup, GetType(FrmWaferFileSetup))
+        With ModMain.gFrmWaferSetup
+            .LoadDieFile(dies)
+            .LstBxDieData.SelectedIndex = 2
+            Click(.BtnChangeRefDie)
+            Click(.BtnBuildMap)
+        End With
+        Dim pt As PointF
+        ModMain.objWaferDesc.Blocks(0).DieXYPosition(New Point(3, 0), pt)
+        Assert.That(pt, Iz.EqualTo(New PointF(-(7000 - 3000), 9000 - 2500)))
+        Assert.That(ModMain.objWaferDesc.lnRefDieName, Iz.EqualTo("D2"))
+    End Sub
+
+    <Test>
+    Public Sub J3_MechDriverSetupOfTheWholeWafer_TestsEveryEnabledDieOfEveryBlock()
+        Dim w = NewBuiltSetup("r.mdb")
+        w.Blocks(3).DieON(New Point(1, 0)) = False
+        w.StoreParameters(-1)
+        w.CloseDbase()
+        Dim file As String = w.SetupName
+        Dim drv As Driver = StartAddIn()
+        ModMain.gfrmMain.tmrRestartTest.Interval = 10
+        Dim ok As Boolean
+        drv.OpenMechDriverSetup(file, 1, "", ok)
+        WaitForRun()
+        For b As Integer = 1 To 6
+            For r As Integer = 0 To 1
+                For c As Integer = 0 To 1
+                    With ModMain.objWaferDesc.Blocks(b)
+                        Assert.That(.TestOutcome(New Point(r, c)) > 0, Iz.EqualTo(.DieON(New Point(r, c))), "block " & b & " die " & r & "," & c)
+                    End With
+                Next
+            Next
+        Next
+        Assert.That(Host.Messages, Iz.Empty)
+    End Sub
+
+    <Test>
+    Public Sub J4_CassetteRun_TestsTheNextWaferAndGoesOn()
+        Dim w = NewBuiltSetup("c.mdb")
+        For c As Integer = 1 To 5
+            w.Blocks(0).DieON(New Point(c \ 3, c Mod 3)) = False ' one child block is left
+        Next
+        w.StoreParameters(-1)
+        w.CloseDbase()
+        Dim file As String = w.SetupName
+        Dim drv As Driver = StartAddIn()
+        Dim ok As Boolean
+        drv.OpenMechDriverSetup(file, 2, "", ok)
+        ' The next wafer takes the prober's load and its fixed 25 s wafer ID delay.
+        Dim wafers As New HashSet(Of String) From {ModMain.objProber.waferPartID}
+        Dim limit As Date = Now.AddSeconds(60)
+        Do Until (wafers.Count = 2 And Not Host.QuasiParameters.Running And ModMain.gfrmMain.tmrRestartTest.Enabled) Or Now > limit
+            System.Windows.Forms.Application.DoEvents()
+            wafers.Add(ModMain.objProber.waferPartID)
+        Loop
+        Dim nextWaferArmed As Boolean = ModMain.gfrmMain.tmrRestartTest.Enabled
+        Host.QuasiParameters.AbortTest = True
+        WaitForRun()
+        Assert.That(wafers.Count, Iz.EqualTo(2))
+        Assert.That(nextWaferArmed, Iz.True)
+        Assert.That(ModMain.objWaferDesc.Blocks(1).TestOutcome(New Point(1, 1)), Iz.GreaterThan(0))
+        Assert.That(Host.Messages, Iz.Empty)
     End Sub
 
     <Test>
