@@ -169,8 +169,9 @@ Namespace Microsoft.VisualBasic.PowerPacks
 
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
             MyBase.OnPaint(e)
-            For Each s As Shape In Shapes
-                s.Draw(e.Graphics)
+            ' The first shape of the collection is in front, so it is drawn last.
+            For i As Integer = Shapes.Count - 1 To 0 Step -1
+                Shapes(i).Draw(e.Graphics)
             Next
         End Sub
     End Class
