@@ -55,6 +55,18 @@ Public Class WaferDescTests
         Return ModMain.gFrmWaferSM
     End Function
 
+    ''' <summary>
+    ''' Saves and closes the setup, starts the add-in as the host does, and has the host open the
+    ''' setup by file in the wafer mode given, which starts the run.
+    ''' </summary>
+    Private Sub StartMechDriverRun(ByVal w As clsWaferDesc, ByVal waferMode As Short)
+        Dim ok As Boolean
+        w.StoreParameters(-1)
+        w.CloseDbase()
+        Dim file As String = w.SetupName
+        StartAddIn().OpenMechDriverSetup(file, waferMode, "", ok)
+    End Sub
+
     <Test>
     Public Sub J14_BuildWaferSetup_GivesOneChildBlockPerParentDie()
         Dim w = NewBuiltSetup("b.mdb")
@@ -292,13 +304,8 @@ Public Class WaferDescTests
     Public Sub J3_MechDriverSetupOfTheWholeWafer_TestsEveryEnabledDieOfEveryBlock()
         Dim w = NewBuiltSetup("r.mdb")
         w.Blocks(3).DieON(New Point(1, 0)) = False
-        w.StoreParameters(-1)
-        w.CloseDbase()
-        Dim file As String = w.SetupName
-        Dim drv As Driver = StartAddIn()
+        StartMechDriverRun(w, 1)
         ModMain.gfrmMain.tmrRestartTest.Interval = 10
-        Dim ok As Boolean
-        drv.OpenMechDriverSetup(file, 1, "", ok)
         WaitForRun()
         For b As Integer = 1 To 6
             For r As Integer = 0 To 1
@@ -318,12 +325,7 @@ Public Class WaferDescTests
         For c As Integer = 1 To 5
             w.Blocks(0).DieON(New Point(c \ 3, c Mod 3)) = False ' one child block is left
         Next
-        w.StoreParameters(-1)
-        w.CloseDbase()
-        Dim file As String = w.SetupName
-        Dim drv As Driver = StartAddIn()
-        Dim ok As Boolean
-        drv.OpenMechDriverSetup(file, 2, "", ok)
+        StartMechDriverRun(w, 2)
         ' The next wafer takes the prober's load and its fixed 25 s wafer ID delay.
         Dim wafers As New HashSet(Of String) From {ModMain.objProber.waferPartID}
         Dim limit As Date = Now.AddSeconds(60)
