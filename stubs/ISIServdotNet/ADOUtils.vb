@@ -13,11 +13,12 @@ Namespace ISIServdotNet
             If t IsNot Nothing AndAlso t.Columns.Contains(item) AndAlso t.Rows.Count > 0 AndAlso Not IsDBNull(t.Rows(0)(item)) Then
                 Dim text As String = Convert.ToString(t.Rows(0)(item), CultureInfo.InvariantCulture)
                 Dim number As Double
-                If TypeOf defaultValue Is Boolean AndAlso Double.TryParse(text, NumberStyles.Float, CultureInfo.InvariantCulture, number) Then
+                Dim isNumber As Boolean = Double.TryParse(text, NumberStyles.Float, CultureInfo.InvariantCulture, number)
+                If TypeOf defaultValue Is Boolean AndAlso isNumber Then
                     Return number <> 0
                 End If
                 ' A fraction under a whole-number default comes back unrounded, so a Single field keeps it (12.5 stays 12.5).
-                If Not TypeOf defaultValue Is String AndAlso Double.TryParse(text, NumberStyles.Float, CultureInfo.InvariantCulture, number) AndAlso number <> Math.Truncate(number) Then
+                If Not TypeOf defaultValue Is String AndAlso isNumber AndAlso number <> Math.Truncate(number) Then
                     Return number
                 End If
                 Return Convert.ChangeType(text, defaultValue.GetType(), CultureInfo.InvariantCulture)
