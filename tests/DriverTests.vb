@@ -159,17 +159,21 @@ Public Class DriverTests
     End Sub
 
     <Test>
-    Public Sub Settings_AFractionSavedIsRestoredAtTheNextStart()
+    Public Sub Settings_AFractionOrALargeBarPositionSavedIsRestoredAtTheNextStart()
         KeepingSettings(
             Sub()
                 StartAddIn()
                 objTester.preprobeXOffset = 12.5
                 objTester.MagnetOverheatResThreshold = 3.7
+                objProber.BarSetPt1X = 123861
+                objProber.BarSetPt1Y = 115710
                 objTester.StoreParameters()
                 objTester.preprobeXOffset = 0
+                objProber.BarSetPt1X = 0
                 StartAddIn()
                 Assert.That(objTester.preprobeXOffset, Iz.EqualTo(12.5))
                 Assert.That(objTester.MagnetOverheatResThreshold, Iz.EqualTo(3.7).Within(0.0001))
+                Assert.That({objProber.BarSetPt1X, objProber.BarSetPt1Y}, Iz.EqualTo({123861, 115710}))
                 Assert.That(objWaferDesc.SetupName, Does.EndWith("generic.mdb"))
                 Assert.That(Host.Messages, Iz.Empty)
             End Sub)

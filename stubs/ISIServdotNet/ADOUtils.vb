@@ -17,8 +17,9 @@ Namespace ISIServdotNet
                 If TypeOf defaultValue Is Boolean AndAlso isNumber Then
                     Return number <> 0
                 End If
-                ' A fraction under a whole-number default comes back unrounded, so a Single field keeps it (12.5 stays 12.5).
-                If Not TypeOf defaultValue Is String AndAlso isNumber AndAlso number <> Math.Truncate(number) Then
+                ' A number under a numeric default comes back as stored, so the caller's field takes it
+                ' whatever the default's type: 12.5 stays 12.5, and 123861 fits an Integer field under a Short default.
+                If Not TypeOf defaultValue Is String AndAlso isNumber Then
                     Return number
                 End If
                 Return Convert.ChangeType(text, defaultValue.GetType(), CultureInfo.InvariantCulture)
