@@ -7,7 +7,7 @@ Namespace ISIServdotNet
 
     Public Class ADOUtils
 
-        ''' <summary>Returns the item typed as defaultValue (a fraction as a Double); a missing item gives defaultValue, and is added when createMissing.</summary>
+        ''' <summary>Returns the item typed as defaultValue (a number under a numeric default as the Double stored); a missing item gives defaultValue, and is added when createMissing.</summary>
         Public Shared Function GetXMLItem(ByVal ds As DataSet, ByVal table As String, ByVal item As String, ByVal defaultValue As Object, ByVal createMissing As Boolean) As Object
             Dim t As DataTable = ds.Tables(table)
             If t IsNot Nothing AndAlso t.Columns.Contains(item) AndAlso t.Rows.Count > 0 AndAlso Not IsDBNull(t.Rows(0)(item)) Then
