@@ -43,13 +43,17 @@ Friend Class frmProbeCardAlign
         Dim i_YMove As Integer
         Dim FXPos, FYPos As Single
 
-        i_YMove = CInt(txtYStep.Text)
-        If Index = 1 Then i_YMove = -1 * i_YMove
+        Try
+            i_YMove = CInt(txtYStep.Text)
+            If Index = 1 Then i_YMove = -1 * i_YMove
 
-        objProber.GoToAbsolutePosition(0, i_YMove)
-        objProber.GetXYCoordinates(FXPos, FYPos)
-        txtXPos.Text = CStr(FXPos)
-        txtYPos.Text = CStr(FYPos)
+            objProber.GoToAbsolutePosition(0, i_YMove)
+            objProber.GetXYCoordinates(FXPos, FYPos)
+            txtXPos.Text = CStr(FXPos)
+            txtYPos.Text = CStr(FYPos)
+        Catch ex As Exception
+            ExceptionHandler("CmdMoveY", ex, ErrModId)
+        End Try
 
     End Sub
 	
@@ -208,10 +212,13 @@ Friend Class frmProbeCardAlign
 
             ' The head ground is released for both readings and restored afterwards.
             QST.Barx2G3Parameters.FastReadHeadGround(False)
-            ' The default bias is divided by 1000, so a setting of 150 is passed as 0.15.
-            fRes1 = QST.Barx2G3Parameters.ReadPinPinRes(0, 10, QST.SystemParameters.DefaultReadBiasCh1 / 1000.0F, 1, 3)
-            fRes2 = QST.Barx2G3Parameters.ReadPinPinRes(1, 10, QST.SystemParameters.DefaultReadBiasCh2 / 1000.0F, 1, 3)
-            QST.Barx2G3Parameters.FastReadHeadGround(True)
+            Try
+                ' The default bias is divided by 1000, so a setting of 150 is passed as 0.15.
+                fRes1 = QST.Barx2G3Parameters.ReadPinPinRes(0, 10, QST.SystemParameters.DefaultReadBiasCh1 / 1000.0F, 1, 3)
+                fRes2 = QST.Barx2G3Parameters.ReadPinPinRes(1, 10, QST.SystemParameters.DefaultReadBiasCh2 / 1000.0F, 1, 3)
+            Finally
+                QST.Barx2G3Parameters.FastReadHeadGround(True)
+            End Try
 
             lblRes(0).Text = fRes1.ToString("F2")
             lblRes(1).Text = fRes2.ToString("F2")
@@ -291,30 +298,34 @@ Friend Class frmProbeCardAlign
         Dim SBufSub() As String
         Dim strH, strTemp As String
 
-        'GetPosition
-        Call IBWrite("R" & objProber.EOString)
-        ' The position reply is split at "X". The first part without its first character is Y and
-        ' the second part is X, each divided by 10, so 1000 becomes 100.
-        sbuf = IBRead(-1, False)
-        strTemp = "R"
-        sbuf = ProcessStringStripLeftnRight(sbuf, strTemp, objProber.EOString)
-        If sbuf <> "" Then
-            SBufSub = Split(sbuf, "X")
-            'Get X
-            strH = Mid(SBufSub(0), 2, Len(SBufSub(0)) - 1)
-            fGotoY = CSng(strH) / 10
-            fGotoX = CSng(SBufSub(1)) / 10
-            'move
-            iYMove = fGotoY - CDbl(TxtGotoY.Text)
-            iXMove = fGotoX - CDbl(TxtGotoX.Text)
-            objProber.GoToAbsolutePosition(CInt(iXMove), CInt(iYMove))
-        End If
+        Try
+            'GetPosition
+            Call IBWrite("R" & objProber.EOString)
+            ' The position reply is split at "X". The first part without its first character is Y and
+            ' the second part is X, each divided by 10, so 1000 becomes 100.
+            sbuf = IBRead(-1, False)
+            strTemp = "R"
+            sbuf = ProcessStringStripLeftnRight(sbuf, strTemp, objProber.EOString)
+            If sbuf <> "" Then
+                SBufSub = Split(sbuf, "X")
+                'Get X
+                strH = Mid(SBufSub(0), 2, Len(SBufSub(0)) - 1)
+                fGotoY = CSng(strH) / 10
+                fGotoX = CSng(SBufSub(1)) / 10
+                'move
+                iYMove = fGotoY - CDbl(TxtGotoY.Text)
+                iXMove = fGotoX - CDbl(TxtGotoX.Text)
+                objProber.GoToAbsolutePosition(CInt(iXMove), CInt(iYMove))
+            End If
 
-        ' This always runs, even when the reply is empty, so the target fields end up showing the
-        ' actual position.
-        objProber.GetXYCoordinates(FXPos, FYPos)
-        TxtGotoX.Text = FXPos
-        TxtGotoY.Text = FYPos
+            ' This runs whenever the reply is empty or the move was made, so the target fields end
+            ' up showing the actual position.
+            objProber.GetXYCoordinates(FXPos, FYPos)
+            TxtGotoX.Text = FXPos
+            TxtGotoY.Text = FYPos
+        Catch ex As Exception
+            ExceptionHandler("BtnGoto", ex, ErrModId)
+        End Try
     End Sub
 
     Private Sub BtnAbortSoak_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnAbortSoak.Click

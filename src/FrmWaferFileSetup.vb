@@ -42,64 +42,68 @@ Public Class FrmWaferFileSetup
         s = System.IO.File.OpenText(StrFileName)
         LstBxDieData.Items.Clear()
         strdata.Clear()
-        While s.EndOfStream = False
-            indieData = s.ReadLine
-            ' The three lines after REFDIE are read as "label:value" pairs (name, X, Y), and only
-            ' the text after the first colon is kept. A line with no colon throws.
-            If indieData.Contains("REFDIE") = True Then
-                diedatastr = Split(s.ReadLine, ":")
-                GrpBxDie2.Text = "Reference Die : " & diedatastr(1).ToString
-                RefDieName = diedatastr(1).ToString
-                diedatastr = Split(s.ReadLine, ":")
-                TxtBxRefDieXLoc.Text = diedatastr(1).ToString
-                RefXDieLoc = diedatastr(1).ToString
-                diedatastr = Split(s.ReadLine, ":")
-                TxtBxRefDieYLoc.Text = diedatastr(1).ToString
-                RefYDieLoc = diedatastr(1).ToString
-            End If
-            ' The DIESTOTEST line itself is skipped. Every later line, to the end of the file, is
-            ' read as "Id,X,Y".
-            If indieData.Contains("DIESTOTEST") = True Then
-                readingDies = True
+        Try
+            While s.EndOfStream = False
                 indieData = s.ReadLine
-            End If
-            If readingDies = True Then
-                diedatastr = Split(indieData, ",")
-                striddata = New clsWaferDesc.MapFList
-                striddata.Id = diedatastr(0).ToString
-                striddata.XLoc = diedatastr(1).ToString
-                striddata.YLoc = diedatastr(2).ToString
+                ' The three lines after REFDIE are read as "label:value" pairs (name, X, Y), and only
+                ' the text after the first colon is kept. A line with no colon throws.
+                If indieData.Contains("REFDIE") = True Then
+                    diedatastr = Split(s.ReadLine, ":")
+                    GrpBxDie2.Text = "Reference Die : " & diedatastr(1).ToString
+                    RefDieName = diedatastr(1).ToString
+                    diedatastr = Split(s.ReadLine, ":")
+                    TxtBxRefDieXLoc.Text = diedatastr(1).ToString
+                    RefXDieLoc = diedatastr(1).ToString
+                    diedatastr = Split(s.ReadLine, ":")
+                    TxtBxRefDieYLoc.Text = diedatastr(1).ToString
+                    RefYDieLoc = diedatastr(1).ToString
+                End If
+                ' The DIESTOTEST line itself is skipped. Every later line, to the end of the file, is
+                ' read as "Id,X,Y" (blank lines are passed over).
+                If indieData.Contains("DIESTOTEST") = True Then
+                    readingDies = True
+                    indieData = s.ReadLine
+                End If
+                If readingDies = True And indieData <> "" Then
+                    diedatastr = Split(indieData, ",")
+                    striddata = New clsWaferDesc.MapFList
+                    striddata.Id = diedatastr(0).ToString
+                    striddata.XLoc = diedatastr(1).ToString
+                    striddata.YLoc = diedatastr(2).ToString
 
-                If CSng(TxtBxRotateXY.Text) <> 0 And IsNumeric(striddata.XLoc) Then
+                    ' A die at the origin stays there, and has no angle to rotate.
+                    If CSng(TxtBxRotateXY.Text) <> 0 And IsNumeric(striddata.XLoc) AndAlso (striddata.XLoc <> 0 Or striddata.YLoc <> 0) Then
 
-                    RotationAngle = (TxtBxRotateXY.Text * Math.PI) / 180
+                        RotationAngle = (TxtBxRotateXY.Text * Math.PI) / 180
 
-                    RadialDist = Math.Sqrt(striddata.XLoc ^ 2 + striddata.YLoc ^ 2)
-                    ' Atan only returns angles between -90 and +90 degrees. Negative X adds pi to
-                    ' reach the correct half-plane, and negative Y adds 2*pi to keep the angle
-                    ' positive. Example: (-1,1) gives -pi/4 + pi = 3*pi/4, and rotating by 90 then
-                    ' gives (-1,-1).
-                    RadialAngle = Math.Atan(striddata.YLoc / striddata.XLoc)
-                    If CSng(striddata.XLoc) < 0 Then
-                        RadialAngle = RadialAngle + Math.PI
-                    ElseIf CSng(striddata.YLoc) < 0 Then
-                        RadialAngle = RadialAngle + (2 * Math.PI)
+                        RadialDist = Math.Sqrt(striddata.XLoc ^ 2 + striddata.YLoc ^ 2)
+                        ' Atan only returns angles between -90 and +90 degrees. Negative X adds pi to
+                        ' reach the correct half-plane, and negative Y adds 2*pi to keep the angle
+                        ' positive. Example: (-1,1) gives -pi/4 + pi = 3*pi/4, and rotating by 90 then
+                        ' gives (-1,-1).
+                        RadialAngle = Math.Atan(striddata.YLoc / striddata.XLoc)
+                        If CSng(striddata.XLoc) < 0 Then
+                            RadialAngle = RadialAngle + Math.PI
+                        ElseIf CSng(striddata.YLoc) < 0 Then
+                            RadialAngle = RadialAngle + (2 * Math.PI)
+                        End If
+                        RadialAngle = RadialAngle + RotationAngle
+                        striddata.XLoc = (RadialDist * Math.Cos(RadialAngle)).ToString
+                        striddata.YLoc = (RadialDist * Math.Sin(RadialAngle)).ToString
                     End If
-                    RadialAngle = RadialAngle + RotationAngle
-                    striddata.XLoc = (RadialDist * Math.Cos(RadialAngle)).ToString
-                    striddata.YLoc = (RadialDist * Math.Sin(RadialAngle)).ToString
-                End If
 
-                ' Rows whose X is not numeric are listed but kept out of strdata, so list
-                ' positions and strdata positions can differ.
-                If IsNumeric(striddata.XLoc) Then
-                    strdata.Add(striddata)
+                    ' Rows whose X is not numeric are listed but kept out of strdata, so list
+                    ' positions and strdata positions can differ.
+                    If IsNumeric(striddata.XLoc) Then
+                        strdata.Add(striddata)
+                    End If
+                    LstBxDieData.Items.Add(striddata.Id & "," & striddata.XLoc & "," & striddata.YLoc)
                 End If
-                LstBxDieData.Items.Add(striddata.Id & "," & striddata.XLoc & "," & striddata.YLoc)
-            End If
-        End While
-
-        s.Close()
+            End While
+        Finally
+            ' A line that does not parse still closes the file.
+            s.Close()
+        End Try
         s = Nothing
 
     End Sub

@@ -76,7 +76,8 @@ Public Class clsBlock
 
                     centerlocs = Split(objTester.BarSetupParams(objProber.CurrentBlock).CenterDieLocation, ";")
                     endlocs = Split(objTester.BarSetupParams(objProber.CurrentBlock).EndDieLocation, ";")
-                    If centerlocs.Length = 0 Or endlocs.Length = 0 Then
+                    ' Split gives one empty entry for an empty or unset location.
+                    If centerlocs(0) = "" Or endlocs(0) = "" Then
                         RNum = -1
                     Else
                         ' RNum sets which way the rows run along the arc. When the centre die is

@@ -464,6 +464,8 @@ Public Class ClsDRAVOFENProberUF300
             tmpstr = ""
             holder = 0
             Do
+                ' A read that times out leaves nothing, so an emptied buffer ends the loop.
+                tmpstr = ""
                 Try
                     tmpstr = GpibDevice.ReadString
                     stb = GpibDevice.SerialPoll()       '<---sends the serial poll command(User Manual Page#7-10)
@@ -683,14 +685,14 @@ Public Class ClsDRAVOFENProberUF300
         Dim xloc, yloc As Integer
 
         tmpstr = ""
-        rtnval = False
+        rtnval = True
         responseOK = True
 
         GpibDevice.Wait(GpibStatusFlags.Timeout Or GpibStatusFlags.DeviceServiceRequest)   'wait for an SRQ signifying command has been completed   'if the status byte = SRQ_WAF_LOD Then
-        If (GpibDevice.LastStatus And GpibStatusFlags.Error) <> 0 Then Stop
-        If (GpibDevice.LastStatus And GpibStatusFlags.DeviceServiceRequest) = 0 Then Stop
+        If (GpibDevice.LastStatus And GpibStatusFlags.Error) <> 0 Then Return False
+        If (GpibDevice.LastStatus And GpibStatusFlags.DeviceServiceRequest) = 0 Then Return False
         stb = GpibDevice.SerialPoll()                   '<---sends the serial poll command(User Manual Page#7-10)
-        If (GpibDevice.LastStatus And GpibStatusFlags.Error) <> 0 Then Stop
+        If (GpibDevice.LastStatus And GpibStatusFlags.Error) <> 0 Then Return False
         'NOTE:  on prober there 
         '-----------is a pause before it sends ready status(hesitates)
 
@@ -721,7 +723,7 @@ Public Class ClsDRAVOFENProberUF300
 
         If CheckForProberError(tmpstr) = True Then
             responseOK = False
-            rtnval = True
+            rtnval = False
             ErrorStringList = tmpstr
         End If
 
@@ -1917,10 +1919,10 @@ Public Class ClsDRAVOFENProberUF300
         LotEndRequest = False
         IBWrite("le" + EOString)
         GpibDevice.Wait(GpibStatusFlags.Timeout Or GpibStatusFlags.DeviceServiceRequest)   'wait for an SRQ signifying command has been completed   'if the status byte = SRQ_WAF_LOD Then
-        If (GpibDevice.LastStatus And GpibStatusFlags.Error) <> 0 Then Stop
-        If (GpibDevice.LastStatus And GpibStatusFlags.DeviceServiceRequest) = 0 Then Stop
+        If (GpibDevice.LastStatus And GpibStatusFlags.Error) <> 0 Then Return False
+        If (GpibDevice.LastStatus And GpibStatusFlags.DeviceServiceRequest) = 0 Then Return False
         stb = GpibDevice.SerialPoll()                   '<---sends the serial poll command(User Manual Page#7-10)
-        If (GpibDevice.LastStatus And GpibStatusFlags.Error) <> 0 Then Stop
+        If (GpibDevice.LastStatus And GpibStatusFlags.Error) <> 0 Then Return False
         'NOTE:  on prober there 
         '-----------is a pause before it sends ready status(hesitates)
 
@@ -2499,8 +2501,9 @@ Public Class ClsDRAVOFENProberUF300
             mvarRefDieAcquired = False
             CurWC.X = mvarWCenterX
             CurWC.Y = mvarWCenterY
+            Exit Sub
         End If
-        ' These assignments apply after whichever branch ran. They set the wafer centre to the
+        ' These assignments apply after either probe-state branch. They set the wafer centre to the
         ' reference die position from MoveToReferenceDie minus the layout's reference die offset.
         ' For example, a reference die at X 5000.0 with RefDieXOffs 1200.0 gives CurWC.X = 3800.0.
         CurWC.X = xloc - objWaferDesc.RefDieXOffs

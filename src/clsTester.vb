@@ -127,8 +127,9 @@ Public Class clsTester
         'convert from .ini to xml file
         ConvertINItoXML(AppDataPath, "DRAVOFENSetup")
 
-        'Check if the file is readonly
-        Dim fattr As System.IO.FileAttributes = System.IO.File.GetAttributes(sFullFileName$)
+        'Check if the file is readonly; with no file yet, a new one is written
+        Dim fattr As System.IO.FileAttributes
+        If File.Exists(sFullFileName$) Then fattr = System.IO.File.GetAttributes(sFullFileName$)
         If (fattr And FileAttributes.ReadOnly) <> 0 Then
             gUserMSGBox("The DRAVOFENSetup.xml is read-only. settings were not saved.", vbOKOnly, "SolbeZa")
             Exit Sub
@@ -137,7 +138,7 @@ Public Class clsTester
         ' The whole file is loaded first, so every table read here is written back by WriteXml
         ' along with the items set below.
         ds = New System.Data.DataSet
-        ds.ReadXml(sFullFileName$, XmlReadMode.Auto)
+        If File.Exists(sFullFileName$) Then ds.ReadXml(sFullFileName$, XmlReadMode.Auto)
 
         ADOUtils.SetXMLitem(ds, "Broken Bar", "NumSliders", objProber.BrokenBarNumSliders, Nothing)
         ADOUtils.SetXMLitem(ds, "Broken Bar", "BarSetPt1X", objProber.BarSetPt1X, Nothing)
@@ -328,8 +329,9 @@ Public Class clsTester
         Else
             If gfrmMain.sbar IsNot Nothing Then gfrmMain._sbar_Panel1.Text = "MagnetOver Cooled: Res = " & Resistance
         End If
-        ' Uses the same limit formula as the loop condition, so both must change together.
-        If Resistance > ResThreshold - ((ResThreshold * PctOfThreshold) / 100) Then
+        ' Uses the same limit formula as the loop condition, so both must change together: a
+        ' reading at or below the limit is a successful cooling.
+        If Resistance <= ResThreshold - ((ResThreshold * PctOfThreshold) / 100) Then
             MagnetOverHeatDelayRoutine = True
         Else
             MagnetOverHeatDelayRoutine = False

@@ -216,7 +216,7 @@ Friend Class frmMain
                         ' goes to the next entry.
                         If Index = 1 Then Direct = 1 Else Direct = -1
                         lastHead = cmbMoveToBlock.SelectedIndex + Direct
-                        If lastHead >= cmbMoveToBlock.Items.Count - 1 Then Return
+                        If lastHead >= cmbMoveToBlock.Items.Count Then Return
                         If lastHead < 0 Then Return
 
                         GoToSlider(.CurrentBlock, New Point(lastHead, .CurDieVector.Y))
@@ -514,9 +514,10 @@ Friend Class frmMain
                 Else
                     Blockmax = .Blocks.Length - 1
                 End If
-                ' ReDim without Preserve zeroes the array. It has one slot per possible entry: the
-                ' number of blocks, or the column count of block 0 in map-file mode.
-                ReDim CrossRefAr(Blockmax)
+                ' Preserve keeps the entries, so the block of the selected entry is read below. It
+                ' has one slot per possible entry: the number of blocks, or the column count of
+                ' block 0 in map-file mode.
+                ReDim Preserve CrossRefAr(Blockmax)
                 If Not .LoadMapFromFile Then
                     If cmbMoveToBlock.SelectedIndex >= 0 And cmbMoveToBlock.SelectedIndex <= Blockmax Then RowBlock = CrossRefAr(cmbMoveToBlock.SelectedIndex)
                 Else
@@ -885,7 +886,11 @@ Friend Class frmMain
 
     End Sub
     Private Sub txtArcRadius_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtArcRadius.Leave
-        objProber.BrokenBarRadius = Single.Parse(txtArcRadius.Text)
+        Try
+            objProber.BrokenBarRadius = Single.Parse(txtArcRadius.Text)
+        Catch ex As Exception
+            ExceptionHandler("txtArcRadius", ex, ErrModId)
+        End Try
     End Sub
 
     Private Sub txtSetPtX1_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtSetPtX1.KeyUp
@@ -1248,13 +1253,13 @@ Friend Class frmMain
     End Function
 
     Private Sub NID_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NID.Click
-        Me.Show()
+        ToggleForm(True)
 
 
     End Sub
 
     Private Sub NID_MouseDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NID.MouseDoubleClick
-        Me.Show()
+        ToggleForm(True)
     End Sub
 
     Private Sub ChkBxCameraLed_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkBxCameraLed.CheckedChanged

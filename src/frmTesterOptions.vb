@@ -168,7 +168,11 @@ Friend Class frmTesterOptions
     Private Sub txtGPIBAddress_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtGPIBAddress.Leave
         ' CShort rounds text such as "2.6" to 3, while Short.Parse in cmdConnect_Click rejects it.
         ' Connect re-parses the box itself.
-        objTester.GPIBaddress = CShort(txtGPIBAddress.Text)
+        Try
+            objTester.GPIBaddress = CShort(txtGPIBAddress.Text)
+        Catch ex As Exception
+            ExceptionHandler("txtGPIBAddress", ex, ErrModId)
+        End Try
     End Sub
 
     Private Sub TxtMagnetResDelay_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TxtMagnetResDelay.Leave

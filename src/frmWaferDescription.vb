@@ -269,7 +269,8 @@ Friend Class frmWaferDescription
 
                 max = objWaferDesc.MapCrossRefXAR.Count
                 ' Takes the lowest free map number from 1 to 32. For example, with 1, 2 and 4 used
-                ' it picks 3. If all 32 are used, the For loop leaves NewMapNum at 33.
+                ' it picks 3. If all 32 are used, the For loop leaves NewMapNum at 33 and no map is
+                ' added.
                 For NewMapNum = 1 To 32
 
                     If Not objWaferDesc.MapCrossRefXAR.Exists(Function(FMapInfo As clsWaferDesc.clsWaferMapItem)
@@ -278,6 +279,10 @@ Friend Class frmWaferDescription
                         Exit For
                     End If
                 Next
+                If NewMapNum > 32 Then
+                    Call gUserMSGBox("All 32 map numbers are in use. Please remove a map first.", MsgBoxStyle.OkOnly, "SolbeZa")
+                    Exit Sub
+                End If
                 objWaferDesc.MapCrossRefXAR.Add(New clsWaferDesc.clsWaferMapItem() With {.MapName = MapId, .MapNumber = NewMapNum})
                 objTester.WaferMapNumber = NewMapNum
                 objWaferDesc.StoreParameters(-1)
@@ -332,6 +337,7 @@ Friend Class frmWaferDescription
         Dim NewLabel As String = eventArgs.Label
         If RenameBlock(NewLabel) = False Then
             txtBlockName.Text = CurWS.StrName
+            eventArgs.CancelEdit = True
         End If
 
     End Sub
@@ -786,92 +792,98 @@ Friend Class frmWaferDescription
         LstBxDieData.Items.Clear()
         strdata.Clear()
 
-        While Not objReader.EndOfStream
-            line = objReader.ReadLine
-            ' A REFDIE line must be followed by exactly three "label:value" lines: name, X, then
-            ' Y. Only the text after the first colon is used. This test runs on every line, data
-            ' lines included.
-            If line.Contains("REFDIE") Then
-                arr = Split(objReader.ReadLine, ":")
-                Dim REFNAME As String = arr(1).ToString
-                GrpBxDie2.Text = "Reference Die : " & arr(1).ToString
-                arr = Split(objReader.ReadLine, ":")
-                TxtBxRefDieXLoc.Text = arr(1).ToString
-                RefXDieLoc = CSng(arr(1).ToString)
-                arr = Split(objReader.ReadLine, ":")
-                TxtBxRefDieYLoc.Text = arr(1).ToString
-                RefYDieLoc = CSng(arr(1).ToString)
-                objWaferDesc.lnRefDieXLoc = CSng(TxtBxRefDieXLoc.Text)
-                objWaferDesc.lnRefDieYLoc = CSng(TxtBxRefDieYLoc.Text)
-                objWaferDesc.lnRefDieName = REFNAME
-                '*****************************************************************************************************************
-                'Rotate the reference die XY values
-                If TxtBxRotateXY.Text <> 0 Then
-                    RotateAngle = CSng(TxtBxRotateXY.Text) * 3.141592653589793 / 180 ' converted to radians
-
-                    CalcDist = Math.Sqrt(TxtBxRefDieXLoc.Text ^ 2 + TxtBxRefDieYLoc.Text ^ 2)    ' Calculated the distance
-                    ' When X is zero the division gives plus or minus infinity, and Atan returns
-                    ' plus or minus 90 degrees. The quadrant step below then corrects the angle as
-                    ' usual.
-                    CalcAngle = Math.Atan(TxtBxRefDieYLoc.Text / TxtBxRefDieXLoc.Text)  ' calculated the angle
-                    ' Atan only returns -90 to 90 degrees. Adding 180 covers the left half-plane,
-                    ' and adding 360 keeps the lower right quadrant positive.
-                    If TxtBxRefDieXLoc.Text < 0 Then                                             ' If x is negative then you add 180 degrees
-                        CalcAngle = CalcAngle + 3.141592653589793
-                    ElseIf TxtBxRefDieYLoc.Text < 0 Then
-                        CalcAngle = CalcAngle + 6.283185307179586 '360 degrees in radians
-                    End If
-
-                    CalcAngle = CalcAngle + RotateAngle     ' Rotate by inputed angle
-                    TxtBxRefDieXLoc.Text = CalcDist * Math.Cos(CalcAngle)
-                    TxtBxRefDieYLoc.Text = CalcDist * Math.Sin(CalcAngle)
+        Try
+            While Not objReader.EndOfStream
+                line = objReader.ReadLine
+                ' A REFDIE line must be followed by exactly three "label:value" lines: name, X, then
+                ' Y. Only the text after the first colon is used. This test runs on every line, data
+                ' lines included.
+                If line.Contains("REFDIE") Then
+                    arr = Split(objReader.ReadLine, ":")
+                    Dim REFNAME As String = arr(1).ToString
+                    GrpBxDie2.Text = "Reference Die : " & arr(1).ToString
+                    arr = Split(objReader.ReadLine, ":")
+                    TxtBxRefDieXLoc.Text = arr(1).ToString
+                    RefXDieLoc = CSng(arr(1).ToString)
+                    arr = Split(objReader.ReadLine, ":")
+                    TxtBxRefDieYLoc.Text = arr(1).ToString
+                    RefYDieLoc = CSng(arr(1).ToString)
                     objWaferDesc.lnRefDieXLoc = CSng(TxtBxRefDieXLoc.Text)
                     objWaferDesc.lnRefDieYLoc = CSng(TxtBxRefDieYLoc.Text)
-                End If
-                '*****************************************************************************************************************
-            End If
+                    objWaferDesc.lnRefDieName = REFNAME
+                    '*****************************************************************************************************************
+                    'Rotate the reference die XY values
+                    ' A reference die at the origin stays there, and has no angle to rotate.
+                    If TxtBxRotateXY.Text <> 0 And (RefXDieLoc <> 0 Or RefYDieLoc <> 0) Then
+                        RotateAngle = CSng(TxtBxRotateXY.Text) * 3.141592653589793 / 180 ' converted to radians
 
-            If line.Contains("DIESTOTEST") Then
-                dataln = True
-                ' The DIESTOTEST marker line is never parsed. The line after it is read here and
-                ' handled as the first data row in this same pass. Every later line must be
-                ' "Id,X,Y".
-                line = objReader.ReadLine
-            End If
+                        CalcDist = Math.Sqrt(TxtBxRefDieXLoc.Text ^ 2 + TxtBxRefDieYLoc.Text ^ 2)    ' Calculated the distance
+                        ' When X is zero the division gives plus or minus infinity, and Atan returns
+                        ' plus or minus 90 degrees. The quadrant step below then corrects the angle as
+                        ' usual.
+                        CalcAngle = Math.Atan(TxtBxRefDieYLoc.Text / TxtBxRefDieXLoc.Text)  ' calculated the angle
+                        ' Atan only returns -90 to 90 degrees. Adding 180 covers the left half-plane,
+                        ' and adding 360 keeps the lower right quadrant positive.
+                        If TxtBxRefDieXLoc.Text < 0 Then                                             ' If x is negative then you add 180 degrees
+                            CalcAngle = CalcAngle + 3.141592653589793
+                        ElseIf TxtBxRefDieYLoc.Text < 0 Then
+                            CalcAngle = CalcAngle + 6.283185307179586 '360 degrees in radians
+                        End If
 
-            If dataln = True Then
-                arr = Split(line, ",")
-                mystring = New clsWaferDesc.MapFList()
-                mystring.Id = arr(0).ToString
-                mystring.XLoc = arr(1).ToString
-                mystring.YLoc = arr(2).ToString
-                '*****************************************************************************************************************
-                'Rotate the die XY values
-                If Not TxtBxRotateXY.Text = 0 And IsNumeric(mystring.XLoc) = True Then
-                    RotateAngle = CSng(TxtBxRotateXY.Text) * 3.141592653589793 / 180 ' converted to radians
-
-                    CalcDist = Math.Sqrt(mystring.XLoc ^ 2 + mystring.YLoc ^ 2)    ' Calculated the distance
-                    CalcAngle = Math.Atan(mystring.YLoc / mystring.XLoc)  ' calculated the angle
-                    If mystring.XLoc < 0 Then                                             ' If x is negative then you add 180 degrees
-                        CalcAngle = CalcAngle + 3.141592653589793
-                    ElseIf mystring.YLoc < 0 Then
-                        CalcAngle = CalcAngle + 6.283185307179586 '360 degrees in radians
+                        CalcAngle = CalcAngle + RotateAngle     ' Rotate by inputed angle
+                        TxtBxRefDieXLoc.Text = CalcDist * Math.Cos(CalcAngle)
+                        TxtBxRefDieYLoc.Text = CalcDist * Math.Sin(CalcAngle)
+                        objWaferDesc.lnRefDieXLoc = CSng(TxtBxRefDieXLoc.Text)
+                        objWaferDesc.lnRefDieYLoc = CSng(TxtBxRefDieYLoc.Text)
                     End If
-
-                    CalcAngle = CalcAngle + RotateAngle     ' Rotate by inputed angle
-                    mystring.XLoc = CalcDist * Math.Cos(CalcAngle)
-                    mystring.YLoc = CalcDist * Math.Sin(CalcAngle)
+                    '*****************************************************************************************************************
                 End If
-                '*****************************************************************************************************************
-                If IsNumeric(mystring.XLoc) = True Then
-                    strdata.Add(mystring)
+
+                If line.Contains("DIESTOTEST") Then
+                    dataln = True
+                    ' The DIESTOTEST marker line is never parsed. The line after it is read here and
+                    ' handled as the first data row in this same pass. Every later line must be
+                    ' "Id,X,Y" or blank.
+                    line = objReader.ReadLine
                 End If
-                LstBxDieData.Items.Add(mystring.Id & "," & mystring.XLoc & "," & mystring.YLoc)
 
-            End If
+                If dataln = True And line <> "" Then
+                    arr = Split(line, ",")
+                    mystring = New clsWaferDesc.MapFList()
+                    mystring.Id = arr(0).ToString
+                    mystring.XLoc = arr(1).ToString
+                    mystring.YLoc = arr(2).ToString
+                    '*****************************************************************************************************************
+                    'Rotate the die XY values
+                    ' A die at the origin stays there, and has no angle to rotate.
+                    If Not TxtBxRotateXY.Text = 0 And IsNumeric(mystring.XLoc) = True AndAlso (mystring.XLoc <> 0 Or mystring.YLoc <> 0) Then
+                        RotateAngle = CSng(TxtBxRotateXY.Text) * 3.141592653589793 / 180 ' converted to radians
 
-        End While
-        objReader.Close()
+                        CalcDist = Math.Sqrt(mystring.XLoc ^ 2 + mystring.YLoc ^ 2)    ' Calculated the distance
+                        CalcAngle = Math.Atan(mystring.YLoc / mystring.XLoc)  ' calculated the angle
+                        If mystring.XLoc < 0 Then                                             ' If x is negative then you add 180 degrees
+                            CalcAngle = CalcAngle + 3.141592653589793
+                        ElseIf mystring.YLoc < 0 Then
+                            CalcAngle = CalcAngle + 6.283185307179586 '360 degrees in radians
+                        End If
+
+                        CalcAngle = CalcAngle + RotateAngle     ' Rotate by inputed angle
+                        mystring.XLoc = CalcDist * Math.Cos(CalcAngle)
+                        mystring.YLoc = CalcDist * Math.Sin(CalcAngle)
+                    End If
+                    '*****************************************************************************************************************
+                    If IsNumeric(mystring.XLoc) = True Then
+                        strdata.Add(mystring)
+                    End If
+                    LstBxDieData.Items.Add(mystring.Id & "," & mystring.XLoc & "," & mystring.YLoc)
+
+                End If
+
+            End While
+        Finally
+            ' A line that does not parse still closes the file.
+            objReader.Close()
+        End Try
         objReader = Nothing
     End Sub
 

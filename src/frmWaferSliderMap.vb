@@ -253,7 +253,9 @@ Friend Class frmWaferSliderMap
                 End If
                 For dc = 0 To CShort(.About.Columns - 1)
                     Dim theDieIndex = New Point(CurIndex, dc)
-                    If Testout < 0 Then
+                    If IsDBNull(DieMapXAR.Rows(redcIndex)(ARColindex)) Then
+                        ' A cell that xReDim added (a map pasted from a smaller block) leaves the die as it is.
+                    ElseIf Testout < 0 Then
                         .DieON(theDieIndex) = CBool(DieMapXAR.Rows(redcIndex)(ARColindex))
                     ElseIf .DieON(theDieIndex) Then
                         .TestOutcome(theDieIndex) = CShort(DieMapXAR.Rows(redcIndex)(ARColindex))
@@ -383,7 +385,9 @@ Friend Class frmWaferSliderMap
             Dim objBlock As Point
             If Blockindex < .Blocks.Length Then
                 ParentNum = Blockindex
-                For Blockindex = 0 To CShort(.Blocks.Length - 1)
+                ' Only the listed entries of CrossRefAr are set, so a parent that is not listed is
+                ' not found.
+                For Blockindex = 0 To CShort(cmbBlockList.Items.Count - 1)
                     If CrossRefAr(Blockindex) = ParentNum Then
                         objWaferDesc.GetUserFromRealSTR(strDie, strCol, .Blocks(BlockNum).BlockPt, .Blocks(CrossRefAr(Blockindex)).BlockName)
                         ' Selecting first reloads DieMapXAR and the headers with the parent, so

@@ -40,8 +40,8 @@ Module modGPIB
 		'this function is needed for the 995 driver
 		Dim locIBStr As String
 		locIBStr = Space$(100)
-		If GpibDevice Is Nothing Then Return ""
 		If Simulate Then Return "MC"
+		If GpibDevice Is Nothing Then Return ""
 		Try
 			locIBStr = GpibDevice.ReadString
 		Catch ex As NationalInstruments.NI4882.GpibException
@@ -56,6 +56,7 @@ Module modGPIB
 					Return ""
 				End Try
 			Else
+				ExceptionHandler("IBRead: " & LastWriteCommand(0), ex, "ModMain")
 				Return ""
 			End If
 		Catch ex As Exception
@@ -83,10 +84,9 @@ Module modGPIB
 	'should only need serial poll in software, not wait times, hardware or lowest level functions
 	Public Function IBRSP() As Integer
 		If Simulate Then Return 0
-		' Inside this module, PrimaryAddress resolves to this module's Byte field, not ModMain's.
-		' The value returned is the board status flags, not the device status byte.
-		GPIBIF.SerialPoll(New NationalInstruments.NI4882.Address(PrimaryAddress))
-		Return GPIBIF.LastStatus
+		' Inside this module, PrimaryAddress resolves to this module's Byte field, not ModMain's;
+		' Connect sets it to the prober's address. The value returned is the device status byte.
+		Return GPIBIF.SerialPoll(New NationalInstruments.NI4882.Address(PrimaryAddress))
 	End Function
 	Public Sub ConnectSRQHandler()
 		If Simulate Then Exit Sub

@@ -103,6 +103,16 @@ Public Class DriverTests
     End Sub
 
     <Test>
+    Public Sub J4_MagnetCooling_IsTrueOnceCooledAndFalseWhenAborted()
+        StartAddIn()
+        Host.PSBoardParameters.MagnetRes = 5
+        Assert.That(objTester.MagnetOverHeatDelayRoutine(10, 5, 0), Iz.True)
+        Host.PSBoardParameters.MagnetRes = 20
+        Host.QuasiParameters.AbortTest = True
+        Assert.That(objTester.MagnetOverHeatDelayRoutine(10, 5, 0), Iz.False)
+    End Sub
+
+    <Test>
     Public Sub OpenSetupFileTerminate_RegistersTheSliderInfoTestOnce()
         Dim drv As Driver = StartAddIn()
         drv.OpenSetupFileTerminate("", Nothing)
@@ -195,7 +205,7 @@ Public Class DriverTests
     End Sub
 
     <Test>
-    Public Sub Settings_AMissingFileKeepsTheValuesAndWarns()
+    Public Sub Settings_AMissingFileKeepsTheValuesWarnsAndIsWrittenAtTheNextStore()
         KeepingSettings(
             Sub()
                 StartAddIn()
@@ -204,6 +214,10 @@ Public Class DriverTests
                 Assert.That(objTester.RestoreParameters(), Iz.False)
                 Assert.That(objTester.GPIBaddress, Iz.EqualTo(9))
                 Assert.That(Host.Messages(Host.Messages.Count - 1), Does.Contain("was not found"))
+                objTester.StoreParameters()
+                objTester.GPIBaddress = 0
+                Assert.That(objTester.RestoreParameters(), Iz.True)
+                Assert.That(objTester.GPIBaddress, Iz.EqualTo(9))
             End Sub)
     End Sub
 End Class

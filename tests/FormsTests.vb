@@ -40,6 +40,15 @@ Public Class FormsTests
     End Sub
 
     <Test>
+    Public Sub J12_ABlankArcRadius_IsReportedAndKeepsTheRadius()
+        ModMain.objProber.BrokenBarRadius = 700
+        ModMain.gfrmMain.txtArcRadius.Text = ""
+        Raise(ModMain.gfrmMain.txtArcRadius, "OnLeave", EventArgs.Empty)
+        Assert.That(ModMain.objProber.BrokenBarRadius, Iz.EqualTo(700))
+        Assert.That(ModMain.QST.Messages, Has.Some.Contains("txtArcRadius"))
+    End Sub
+
+    <Test>
     Public Sub J12_SetPt2WithOneSlider_LeavesThePitch()
         ModMain.objProber.BrokenBarNumSliders = 1
         ModMain.objProber.BrokenBarXPitch = 123
@@ -64,6 +73,8 @@ Public Class FormsTests
         With ModMain.gfrmBarSetup.grdBarSetup.Rows(0)
             .Cells("Radius").Value = 50000.0F
             .Cells("Pitch").Value = 1000.0F
+            ' An arc whose centre die is not given yet still has a position.
+            blk.DieXYPosition(New Point(2, 0), after)
             .Cells("CenterDieLocation").Value = "2000;0"
             .Cells("EndDieLocation").Value = "4000;0"
         End With
@@ -111,12 +122,14 @@ Public Class FormsTests
             Click(.CmdApplyLayout)
             Dim t As DataTable = .grdProbeLayout.DataSource
             Assert.That(t.Rows.Count, Iz.EqualTo(2))
+            Assert.That(.grdProbeLayout.Columns.Count, Iz.EqualTo(3))
             Assert.That(t.Rows(1)("C1"), Iz.EqualTo("1"))
             Assert.That(t.Rows(0)("C3"), Iz.EqualTo("4"))
             ' A second apply shows its own layout in the grid.
             .TxtNumRows.Text = "3"
             .TxtNumCols.Text = "2"
             Click(.CmdApplyLayout)
+            Assert.That(.grdProbeLayout.Columns.Count, Iz.EqualTo(2))
             Dim c2 As Integer = .grdProbeLayout.Columns("C2").Index
             Assert.That(.grdProbeLayout(c2, 0).Value, Iz.EqualTo("3"))
             Assert.That(.grdProbeLayout(c2, 2).Value, Iz.EqualTo("5"))
@@ -162,11 +175,16 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J21_TesterOptions_ShowsTheStoredPreProbeDelay()
+    Public Sub J21_TesterOptions_ShowsTheStoredPreProbeDelayAndReportsABlankAddress()
         ModMain.objTester.preprobedelay = 250
+        ModMain.objTester.GPIBaddress = 5
         ModMain.gfrmTesterOpt.Dispose()
         GShowForm(ModMain.gfrmTesterOpt, GetType(frmTesterOptions))
         Assert.That(ModMain.gfrmTesterOpt.txtDelaymS.Text, Iz.EqualTo("250"))
+        ModMain.gfrmTesterOpt.txtGPIBAddress.Text = ""
+        Raise(ModMain.gfrmTesterOpt.txtGPIBAddress, "OnLeave", EventArgs.Empty)
+        Assert.That(ModMain.objTester.GPIBaddress, Iz.EqualTo(5))
+        Assert.That(ModMain.QST.Messages, Has.Some.Contains("txtGPIBAddress"))
     End Sub
 
     <Test>
@@ -191,7 +209,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J18_ProbeCardAlign_XStepsMoveTheStageAndBack()
+    Public Sub J18_ProbeCardAlign_XStepsMoveTheStageAndBack_ABlankStepOrTargetIsReported()
         Dim x0, y0 As Single
         ModMain.objProber.HandleUnproccessedSRQs()
         Assert.That(ModMain.objProber.Start(), Iz.True)
@@ -204,8 +222,13 @@ Public Class FormsTests
             Click(._CmdMoveX_1)
             Assert.That(CSng(.txtXPos.Text), Iz.EqualTo(x0).Within(0.5))
             Assert.That(CSng(.txtYPos.Text), Iz.EqualTo(y0).Within(0.5))
+            Assert.That(ModMain.QST.Messages, Iz.Empty)
+            .txtYStep.Text = ""
+            Click(._CmdMoveY_0)
+            .TxtGotoX.Text = ""
+            Click(.BtnGoto)
+            Assert.That(ModMain.QST.Messages, Has.Some.Contains("CmdMoveY").And.Some.Contains("BtnGoto"))
         End With
-        Assert.That(ModMain.QST.Messages, Iz.Empty)
     End Sub
 
     <Test>

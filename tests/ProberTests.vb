@@ -31,6 +31,12 @@ Public Class ProberTests
         Assert.That(objProber.ProbeTipCleanTouchdownCount, Iz.EqualTo(touchdowns + 1))
         Assert.That(objProber.Probe(False), Iz.True)
         Assert.That(objProber.ProbeinContact, Iz.False)
+        ' The status byte a command raises is what a serial poll gives, and a wafer start that
+        ' takes one with no prober error succeeds.
+        IBWrite("D" & objProber.EOString)
+        Assert.That(IBRSP(), Iz.EqualTo(AscW("D"c)))
+        IBWrite("D" & objProber.EOString)
+        Assert.That(objProber.StartWaferTesting(), Iz.True)
 
         objProber.Probing = True
         Assert.That(objProber.StopProber(), Iz.True)
@@ -46,8 +52,12 @@ Public Class ProberTests
         Assert.That(objProber.CheckIfProberInProbeState(), Iz.False)
         Assert.That(objProber.Probe(True), Iz.False)
         Assert.That(objProber.ErrorStringList, Does.Contain("PROBER STOPPED"))
+        ' Out of the probe state the wafer centre is the default one.
+        objProber.setFeducial()
+        Assert.That(objProber.WCenter, Iz.EqualTo(New PointF(123861, 115710)))
         objProber.Start()
         Assert.That(objProber.CheckIfProberInProbeState(), Iz.True)
+        objProber.setFeducial()
     End Sub
 
     <Test>
@@ -142,6 +152,20 @@ Public Class ProberTests
         Assert.That(devs, Iz.EqualTo({"", "5"}))
         Assert.That(objProber.GetWaferTempAsString(), Iz.Empty)
         Assert.That(ModMain.QST.Messages, Has.Some.Contains("No listener"))
+        ' No status byte comes, so the wafer start and the lot end fail.
+        Assert.That(objProber.StartWaferTesting(), Iz.False)
+        Assert.That(objProber.LotEndRequest(), Iz.False)
+    End Sub
+
+    <Test>
+    Public Sub Connect_WithNoAddress_SimulatesTheProberReplies()
+        Try
+            GpibDevice = Nothing
+            objProber.Connect()
+            Assert.That(IBRead(), Iz.EqualTo("MC"))
+        Finally
+            Simulate = False
+        End Try
     End Sub
 
 End Class

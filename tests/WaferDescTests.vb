@@ -256,13 +256,36 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J15_DieMap_GoChildOpensTheChildUnderTheCurrentCell()
-        NewBuiltSetup("g.mdb")
+    Public Sub J15_DieMap_GoChildOpensTheChildUnderTheCurrentCell_GoParentOnlyAListedParent()
+        Dim w = NewBuiltSetup("g.mdb")
+        With w.AddWFStructure
+            .StrName = "Mark" : .Prefix = "M" : .Rows = 1 : .Columns = 1
+        End With
+        w.UpdateWGridsHS()
+        w.BuildWaferMap()
         With OpenDieMap()
             .grdDieMap.CurrentCell = .grdDieMap(2, 1)
             Click(.cmdChild)
             Assert.That(.cmbBlockList.Text, Iz.EqualTo("R(2-2)S"))
+            ' Block type "Bar" (block 0) is taken off the list; the child stays shown.
+            .tvWFBlocks.Nodes("Bar").Checked = False
+            Click(.cmdGotoParent)
+            Assert.That(.cmbBlockList.Text, Iz.EqualTo("R(2-2)S"))
         End With
+    End Sub
+
+    <Test>
+    Public Sub J15_DieMap_PasteOfASmallerBlocksMap_LeavesTheDiesItLacks()
+        Dim w = NewBuiltSetup("c2.mdb")
+        w.Blocks(1).DieON(New Point(0, 0)) = False
+        With OpenDieMap()
+            .cmbBlockList.SelectedIndex = 1
+            Click(.cmdCopyMap)
+            .cmbBlockList.SelectedIndex = 0
+            Click(.cmdPasteMap)
+        End With
+        Assert.That(w.Blocks(0).DieON(New Point(0, 0)), Iz.False)
+        Assert.That(w.Blocks(0).DieON(New Point(0, 2)), Iz.True)
     End Sub
 
     <Test>
@@ -298,6 +321,55 @@ Public Class WaferDescTests
         ModMain.objWaferDesc.Blocks(0).DieXYPosition(New Point(3, 0), pt)
         Assert.That(pt, Iz.EqualTo(New PointF(-(7000 - 3000), 9000 - 2500)))
         Assert.That(ModMain.objWaferDesc.lnRefDieName, Iz.EqualTo("D2"))
+        ' A die at the origin stays there when the file is rotated.
+        File.WriteAllLines(dies, {"DIESTOTEST", "NAME,XLOC,YLOC", "D0,0,0", "D1,1000,0"})
+        With ModMain.gFrmWaferSetup
+            .TxtBxRotateXY.Text = "90"
+            .LoadDieFile(dies)
+            Assert.That({ .strdata(0).XLoc, .strdata(0).YLoc}, Iz.EqualTo({"0", "0"}))
+        End With
+    End Sub
+
+    <Test>
+    Public Sub J14_DieFileWithADieAtTheOriginAndATrailingBlankLine_LoadsEveryDie()
+        NewBuiltSetup("d.mdb")
+        Dim dies As String = Path.Combine(Dir, "dies.txt")
+        File.WriteAllLines(dies, {"REFDIE", "Name:D0", "X:0", "Y:0", "DIESTOTEST", "NAME,XLOC,YLOC", "D0,0,0", "D1,1000,0", ""})
+        GShowForm(ModMain.gFrmWaferDescr, GetType(frmWaferDescription))
+        With ModMain.gFrmWaferDescr
+            .TxtBxRotateXY.Text = "90"
+            .LoadDieFile(dies)
+            Assert.That(.strdata.Count, Iz.EqualTo(2))
+            Assert.That({ .strdata(0).XLoc, .strdata(0).YLoc, .TxtBxRefDieXLoc.Text}, Iz.EqualTo({"0", "0", "0"}))
+        End With
+    End Sub
+
+    <Test>
+    Public Sub J8_MoveToBlockList_KeepsTheChosenBlockWhenTheFormComesBack()
+        NewBuiltSetup("l.mdb")
+        ModMain.objProber.CurrentBlock = 0 ' a parent block, which the list does not hold
+        Raise(ModMain.gfrmMain, "OnActivated", EventArgs.Empty)
+        ModMain.gfrmMain.cmbMoveToBlock.SelectedIndex = 3
+        Raise(ModMain.gfrmMain, "OnActivated", EventArgs.Empty)
+        Assert.That(ModMain.gfrmMain.cmbMoveToBlock.SelectedIndex, Iz.EqualTo(3))
+    End Sub
+
+    <Test>
+    Public Sub J8_MapFileMode_ForwardStepReachesTheLastDieOfTheFile()
+        StartAddIn().ShowUserMenu()
+        NewBuiltSetup("mf.mdb")
+        Dim dies As String = Path.Combine(Dir, "dies.txt")
+        File.WriteAllLines(dies, {"DIESTOTEST", "NAME,XLOC,YLOC", "D1,1000,2000", "D2,3000,2500", "D3,5000,4000"})
+        GShowForm(ModMain.gFrmWaferSetup, GetType(FrmWaferFileSetup))
+        ModMain.gFrmWaferSetup.LoadDieFile(dies)
+        Click(ModMain.gFrmWaferSetup.BtnBuildMap)
+        ModMain.objProber.CurrentBlock = 0
+        Raise(ModMain.gfrmMain, "OnActivated", EventArgs.Empty)
+        With ModMain.gfrmMain
+            .cmbMoveToBlock.SelectedIndex = 1
+            Click(._cmdNextCol_1)
+            Assert.That(.cmbMoveToBlock.SelectedIndex, Iz.EqualTo(2))
+        End With
     End Sub
 
     <Test>
