@@ -60,7 +60,7 @@ Friend Class FrmProbeCard
             If grdProbeLayout.Columns.Count < CDbl(TxtNumCols.Text) Then
                 NewColumn = New DataGridViewTextBoxColumn
                 NewColumn.HeaderText = col.ToString
-                ' Grid column n shows the table's column "C" & n.
+                ' Grid column n is bound to the table's column "C" & n.
                 NewColumn.Name = "C" & (grdProbeLayout.Columns.Count + 1).ToString
                 NewColumn.DataPropertyName = NewColumn.Name
                 grdProbeLayout.Columns.Add(NewColumn)
@@ -84,10 +84,9 @@ Friend Class FrmProbeCard
         Next
 
         ' The same table is rebuilt on every apply. The grid is unbound first, as setting the same
-        ' DataSource again does not rebind it. The grid's own columns show the table, so none are
-        ' generated beside them.
+        ' DataSource again does not rebind it. The grid's own columns show the table's columns of
+        ' the same name, so none are generated beside them.
         grdProbeLayout.DataSource = Nothing
-        grdProbeLayout.AutoGenerateColumns = False
         ProbeLayoutXAR.Rows.Clear()
         ProbeLayoutXAR.Columns.Clear()
 

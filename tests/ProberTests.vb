@@ -31,6 +31,10 @@ Public Class ProberTests
         Assert.That(objProber.ProbeTipCleanTouchdownCount, Iz.EqualTo(touchdowns + 1))
         Assert.That(objProber.Probe(False), Iz.True)
         Assert.That(objProber.ProbeinContact, Iz.False)
+        ' A Z step reports the height the prober then reads back.
+        Dim z As Short
+        Assert.That(objProber.MoveZ(20, z), Iz.True)
+        Assert.That(z, Iz.EqualTo(20))
         ' The status byte a command raises is what a serial poll gives, and a wafer start that
         ' takes one with no prober error succeeds.
         IBWrite("D" & objProber.EOString)
