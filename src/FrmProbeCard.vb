@@ -25,7 +25,8 @@ Friend Class FrmProbeCard
         Dim NewColumn As DataGridViewColumn
         Dim GridColumn As DataGridViewColumn
 
-		If CDbl(TxtNumRows.Text) <= 0 Or CDbl(TxtNumCols.Text) <= 0 Then
+		' The row count is kept numeric by its Validating handler; the column count is checked here.
+		If Not IsNumeric(TxtNumCols.Text) OrElse (CDbl(TxtNumRows.Text) <= 0 Or CDbl(TxtNumCols.Text) <= 0) Then
 			gUserMSGBox("Could not set: Col or Rows cannot equal 0", MsgBoxStyle.OkOnly, "SolbeZa")
 			Exit Sub
 		End If

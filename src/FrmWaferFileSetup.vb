@@ -134,7 +134,8 @@ Public Class FrmWaferFileSetup
 
     Private Sub BtnChangeRefDie_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnChangeRefDie.Click
         Dim dieline() As String
-        If LstBxDieData.SelectedItem IsNot Nothing AndAlso LstBxDieData.SelectedItem.ToString <> "" Then
+        ' Entry 0 is the "NAME,XLOC,YLOC" header row, which is no die.
+        If LstBxDieData.SelectedIndex > 0 AndAlso LstBxDieData.SelectedItem.ToString <> "" Then
             dieline = Split(LstBxDieData.SelectedItem.ToString, ",")
             GrpBxDie2.Text = "Reference Die : " & dieline(0).ToString
             RefDieName = dieline(0).ToString

@@ -416,9 +416,13 @@ Friend Class frmWaferDescription
 
     End Sub
     Private Sub txtColor_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtColor.Leave
-        ' The colour is edited as hex and shown with Hex() in ShowNode. For example, "FF" is
-        ' stored as 255.
-        CurWS.StrColor = Integer.Parse(txtColor.Text, Globalization.NumberStyles.HexNumber)
+        Try
+            ' The colour is edited as hex and shown with Hex() in ShowNode. For example, "FF" is
+            ' stored as 255.
+            CurWS.StrColor = Integer.Parse(txtColor.Text, Globalization.NumberStyles.HexNumber)
+        Catch ex As Exception
+            ExceptionHandler("txtColor_Leave", ex, ErrModId)
+        End Try
     End Sub
     Private Sub txtComment_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtComment.KeyUp
         Dim KeyCode As Short = eventArgs.KeyCode
@@ -472,10 +476,11 @@ Friend Class frmWaferDescription
 
     End Sub
     Private Sub txtRefDieXOffs_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtRefDieXOffs.Leave
-
-
-        objWaferDesc.RefDieXOffs = CSng(txtRefDieXOffs.Text)
-
+        Try
+            objWaferDesc.RefDieXOffs = CSng(txtRefDieXOffs.Text)
+        Catch ex As Exception
+            ExceptionHandler("txtRefDieXOffs_Leave", ex, ErrModId)
+        End Try
     End Sub
     Private Sub txtRefDieYOffs_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtRefDieYOffs.KeyUp
         Dim KeyCode As Short = eventArgs.KeyCode
@@ -485,10 +490,11 @@ Friend Class frmWaferDescription
         End If
     End Sub
     Private Sub txtRefDieYOffs_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtRefDieYOffs.Leave
-
-
-        objWaferDesc.RefDieYOffs = CSng(txtRefDieYOffs.Text)
-
+        Try
+            objWaferDesc.RefDieYOffs = CSng(txtRefDieYOffs.Text)
+        Catch ex As Exception
+            ExceptionHandler("txtRefDieYOffs_Leave", ex, ErrModId)
+        End Try
     End Sub
     Private Sub txtRefX_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtRefX.KeyUp
         Dim KeyCode As Short = eventArgs.KeyCode
@@ -499,9 +505,11 @@ Friend Class frmWaferDescription
 
     End Sub
     Private Sub txtRefX_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtRefX.Leave
-
-        CurWS.ColRef = CShort(txtRefX.Text)
-
+        Try
+            CurWS.ColRef = CShort(txtRefX.Text)
+        Catch ex As Exception
+            ExceptionHandler("txtRefX_Leave", ex, ErrModId)
+        End Try
     End Sub
     Private Sub txtRefXPos_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtRefXPos.KeyUp
         Dim KeyCode As Short = eventArgs.KeyCode
@@ -512,9 +520,12 @@ Friend Class frmWaferDescription
 
     End Sub
     Private Sub txtRefXPos_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtRefXPos.Leave
-
-        CurWS.ColRefOffset = Single.Parse(txtRefXPos.Text)
-        ShowWafPos()
+        Try
+            CurWS.ColRefOffset = Single.Parse(txtRefXPos.Text)
+            ShowWafPos()
+        Catch ex As Exception
+            ExceptionHandler("txtRefXPos_Leave", ex, ErrModId)
+        End Try
     End Sub
     Private Sub txtRefY_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtRefY.KeyUp
         Dim KeyCode As Short = eventArgs.KeyCode
@@ -524,10 +535,11 @@ Friend Class frmWaferDescription
         End If
     End Sub
     Private Sub txtRefY_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtRefY.Leave
-
-
-        CurWS.RowRef = Short.Parse(txtRefY.Text)
-
+        Try
+            CurWS.RowRef = Short.Parse(txtRefY.Text)
+        Catch ex As Exception
+            ExceptionHandler("txtRefY_Leave", ex, ErrModId)
+        End Try
     End Sub
     Private Sub txtRefYPos_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtRefYPos.KeyUp
         Dim KeyCode As Short = eventArgs.KeyCode
@@ -538,8 +550,12 @@ Friend Class frmWaferDescription
 
     End Sub
     Private Sub txtRefYPos_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtRefYPos.Leave
-        CurWS.RowRefOffset = Single.Parse(txtRefYPos.Text)
-        ShowWafPos()
+        Try
+            CurWS.RowRefOffset = Single.Parse(txtRefYPos.Text)
+            ShowWafPos()
+        Catch ex As Exception
+            ExceptionHandler("txtRefYPos_Leave", ex, ErrModId)
+        End Try
     End Sub
     Private Sub txtWaferSize_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtWaferSize.KeyUp
         Dim KeyCode As Short = eventArgs.KeyCode
@@ -550,11 +566,12 @@ Friend Class frmWaferDescription
 
     End Sub
     Private Sub txtWaferSize_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtWaferSize.Leave
-
-
-        objWaferDesc.WaferDiameter = CSng(txtWaferSize.Text)
-        ShowWafPos()
-
+        Try
+            objWaferDesc.WaferDiameter = CSng(txtWaferSize.Text)
+            ShowWafPos()
+        Catch ex As Exception
+            ExceptionHandler("txtWaferSize_Leave", ex, ErrModId)
+        End Try
     End Sub
     Private Sub txtWaferSN_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtWaferSN.KeyUp
         Dim KeyCode As Short = eventArgs.KeyCode
@@ -682,10 +699,11 @@ Friend Class frmWaferDescription
         End If
     End Sub
     Private Sub txtXDies_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtXDies.Leave
-
-
-        CurWS.Columns = Short.Parse(txtXDies.Text)
-
+        Try
+            CurWS.Columns = Short.Parse(txtXDies.Text)
+        Catch ex As Exception
+            ExceptionHandler("txtXDies_Leave", ex, ErrModId)
+        End Try
     End Sub
     Private Sub txtXPitch_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtXPitch.KeyUp
         Dim KeyCode As Short = eventArgs.KeyCode
@@ -696,10 +714,12 @@ Friend Class frmWaferDescription
         End If
     End Sub
     Private Sub txtXPitch_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtXPitch.Leave
-
-        CurWS.ColPitch = Single.Parse(txtXPitch.Text)
-        ShowWafPos()
-
+        Try
+            CurWS.ColPitch = Single.Parse(txtXPitch.Text)
+            ShowWafPos()
+        Catch ex As Exception
+            ExceptionHandler("txtXPitch_Leave", ex, ErrModId)
+        End Try
     End Sub
     Private Sub txtYDies_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtYDies.KeyUp
         Dim KeyCode As Short = eventArgs.KeyCode
@@ -709,9 +729,11 @@ Friend Class frmWaferDescription
         End If
     End Sub
     Private Sub txtYDies_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtYDies.Leave
-
-        CurWS.Rows = Short.Parse(txtYDies.Text)
-
+        Try
+            CurWS.Rows = Short.Parse(txtYDies.Text)
+        Catch ex As Exception
+            ExceptionHandler("txtYDies_Leave", ex, ErrModId)
+        End Try
     End Sub
     Private Sub txtYPitch_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtYPitch.KeyUp
         Dim KeyCode As Short = eventArgs.KeyCode
@@ -721,13 +743,14 @@ Friend Class frmWaferDescription
         End If
     End Sub
     Private Sub txtYPitch_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtYPitch.Leave
-
-
-        CurWS.RowPitch = Single.Parse(txtYPitch.Text)
-        ' The parsed value is written back so the box shows the stored number.
-        txtYPitch.Text = CStr(CurWS.RowPitch)
-        ShowWafPos()
-
+        Try
+            CurWS.RowPitch = Single.Parse(txtYPitch.Text)
+            ' The parsed value is written back so the box shows the stored number.
+            txtYPitch.Text = CStr(CurWS.RowPitch)
+            ShowWafPos()
+        Catch ex As Exception
+            ExceptionHandler("txtYPitch_Leave", ex, ErrModId)
+        End Try
     End Sub
 #End Region
 
@@ -891,7 +914,8 @@ Friend Class frmWaferDescription
         If LstBxDieData.Items.Count = 0 Then
             MessageBox.Show("Load a File First", "Error In Setting RefDie", MessageBoxButtons.OK)
         Else
-            If LstBxDieData.SelectedItem IsNot Nothing AndAlso LstBxDieData.SelectedItem.ToString <> "" Then
+            ' Entry 0 is the "NAME,XLOC,YLOC" header row, which is no die.
+            If LstBxDieData.SelectedIndex > 0 AndAlso LstBxDieData.SelectedItem.ToString <> "" Then
                 Dim Arr() As String = Split(LstBxDieData.SelectedItem.ToString, ",")
                 GrpBxDie2.Text = "Reference Die : " & Arr(0).ToString
                 TxtBxRefDieXLoc.Text = Arr(1).ToString

@@ -466,10 +466,14 @@ Friend Class frmWaferSliderMap
     ''' StoreParameters and RestoreParameters on the shown block, then the grid is reloaded.
     ''' </summary>
     Private Sub cmdSQLSelect_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSQLSelect.Click
-        objWaferDesc.StoreParameters(PrevIndex)
-        objWaferDesc.SQLUpdate(txtSQLSelect.Text, PrevIndex)
-        objWaferDesc.RestoreParameters(PrevIndex)
-        CopyToDieMapXAR(PrevIndex)
+        Try
+            objWaferDesc.StoreParameters(PrevIndex)
+            objWaferDesc.SQLUpdate(txtSQLSelect.Text, PrevIndex)
+            objWaferDesc.RestoreParameters(PrevIndex)
+            CopyToDieMapXAR(PrevIndex)
+        Catch ex As Exception
+            ExceptionHandler("cmdSQLSelect_Click", ex, ErrModId)
+        End Try
     End Sub
 
     ''' <summary>

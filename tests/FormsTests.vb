@@ -133,6 +133,9 @@ Public Class FormsTests
             Dim c2 As Integer = .grdProbeLayout.Columns("C2").Index
             Assert.That(.grdProbeLayout(c2, 0).Value, Iz.EqualTo("3"))
             Assert.That(.grdProbeLayout(c2, 2).Value, Iz.EqualTo("5"))
+            .TxtNumCols.Text = ""
+            Click(.CmdApplyLayout)
+            Assert.That(ModMain.QST.Messages, Has.Some.Contains("cannot equal 0"))
         End With
     End Sub
 

@@ -313,6 +313,8 @@ Public Class WaferDescTests
         GShowForm(ModMain.gFrmWaferSetup, GetType(FrmWaferFileSetup))
         With ModMain.gFrmWaferSetup
             .LoadDieFile(dies)
+            .LstBxDieData.SelectedIndex = 0 ' the header row, which is no die
+            Click(.BtnChangeRefDie)
             .LstBxDieData.SelectedIndex = 2
             Click(.BtnChangeRefDie)
             Click(.BtnBuildMap)
@@ -341,7 +343,33 @@ Public Class WaferDescTests
             .LoadDieFile(dies)
             Assert.That(.strdata.Count, Iz.EqualTo(2))
             Assert.That({ .strdata(0).XLoc, .strdata(0).YLoc, .TxtBxRefDieXLoc.Text}, Iz.EqualTo({"0", "0", "0"}))
+            .LstBxDieData.SelectedIndex = 0 ' the header row, which is no die
+            Click(.BtnChangeRefDie)
         End With
+    End Sub
+
+    <Test>
+    Public Sub J14_DescribeWafer_ABlankNumberBoxIsReportedAndChangesNothing()
+        Dim w = NewBuiltSetup("bx.mdb")
+        GShowForm(ModMain.gFrmWaferDescr, GetType(frmWaferDescription))
+        With ModMain.gFrmWaferDescr
+            For Each box As TextBox In { .txtColor, .txtRefDieXOffs, .txtRefDieYOffs, .txtRefX, .txtRefXPos, .txtRefY, .txtRefYPos, .txtWaferSize, .txtXDies, .txtXPitch, .txtYDies, .txtYPitch}
+                box.Text = ""
+                Raise(box, "OnLeave", EventArgs.Empty)
+            Next
+        End With
+        Assert.That(ModMain.QST.Messages.Count, Iz.EqualTo(12))
+        Assert.That(w.GetWaferStructure(0, "Bar").Columns, Iz.EqualTo(3))
+    End Sub
+
+    <Test>
+    Public Sub J15_DieMap_AnSQLUpdateThatDoesNotRun_IsReported()
+        NewBuiltSetup("sq.mdb")
+        With OpenDieMap()
+            .txtSQLSelect.Text = "NoSuchColumn=1 WHERE DieRow=0"
+            Click(.cmdSQLSelect)
+        End With
+        Assert.That(ModMain.QST.Messages, Has.Some.Contains("cmdSQLSelect_Click"))
     End Sub
 
     <Test>
