@@ -116,20 +116,24 @@ Public Class FrmWaferFileSetup
         ' those fields.
         Dim RefXDieLoc, RefYDieLoc As Single
 
-        Call IBWrite("R" & objProber.EOString)
-        ProberData = IBRead(-1, False)
-        ProbCoord = Split(ProcessStringStripLeftnRight(ProberData, "R", objProber.EOString), "X")
-        ' The first piece of the reply holds Y after a one-character prefix. Both values are
-        ' divided by 10, e.g. 1234 becomes 123.4.
-        Ycoord = CSng(Mid(ProbCoord(0), 2, Len(ProbCoord(0)) - 1)) / 10
-        XCoord = CSng(ProbCoord(1)) / 10
-        RefXDieLoc = objProber.WCenter.X - objWaferDesc.RefDieXOffs
-        RefYDieLoc = objProber.WCenter.Y - objWaferDesc.RefDieYOffs
-        TxtBxRefDieXoffset.Text = (XCoord - RefXDieLoc).ToString
-        TxtBxRefDieYoffset.Text = (Ycoord - RefYDieLoc).ToString
+        Try
+            Call IBWrite("R" & objProber.EOString)
+            ProberData = IBRead(-1, False)
+            ProbCoord = Split(ProcessStringStripLeftnRight(ProberData, "R", objProber.EOString), "X")
+            ' The first piece of the reply holds Y after a one-character prefix. Both values are
+            ' divided by 10, e.g. 1234 becomes 123.4.
+            Ycoord = CSng(Mid(ProbCoord(0), 2, Len(ProbCoord(0)) - 1)) / 10
+            XCoord = CSng(ProbCoord(1)) / 10
+            RefXDieLoc = objProber.WCenter.X - objWaferDesc.RefDieXOffs
+            RefYDieLoc = objProber.WCenter.Y - objWaferDesc.RefDieYOffs
+            TxtBxRefDieXoffset.Text = (XCoord - RefXDieLoc).ToString
+            TxtBxRefDieYoffset.Text = (Ycoord - RefYDieLoc).ToString
 
-        objWaferDesc.Blocks(0).About.ColRefOffset = XCoord - RefXDieLoc
-        objWaferDesc.Blocks(0).About.RowRefOffset = Ycoord - RefYDieLoc
+            objWaferDesc.Blocks(0).About.ColRefOffset = XCoord - RefXDieLoc
+            objWaferDesc.Blocks(0).About.RowRefOffset = Ycoord - RefYDieLoc
+        Catch ex As Exception
+            ExceptionHandler("BtnGetDieOffsets_Click", ex, "FrmWaferFileSetup: ")
+        End Try
     End Sub
 
     Private Sub BtnChangeRefDie_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnChangeRefDie.Click

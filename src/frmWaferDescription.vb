@@ -936,26 +936,28 @@ Friend Class frmWaferDescription
     Private Sub BtnGetDieOffsets_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnGetDieOffsets.Click
         Dim WPosX, WPosY, RefXDieImgPos, RefYDieImgPos As Single
 
-        IBWrite("R" & objProber.EOString) ' Get reference die information 
-        Dim buf As String = IBRead(-1, False)
-        Dim WPos() As String = Split(ProcessStringStripLeftnRight(buf, "R", objProber.EOString), "X")
+        Try
+            IBWrite("R" & objProber.EOString) ' Get reference die information 
+            Dim buf As String = IBRead(-1, False)
+            Dim WPos() As String = Split(ProcessStringStripLeftnRight(buf, "R", objProber.EOString), "X")
 
-        RefYDieImgPos = CSng(Mid(WPos(0), 2, Len(WPos(0)) - 1)) / 10
-        RefXDieImgPos = CSng(WPos(1)) / 10
-        WPosX = objProber.WCenter.X - objWaferDesc.RefDieXOffs  ' Prober Center Position (microns) - reference die offset
-        WPosY = objProber.WCenter.Y - objWaferDesc.RefDieYOffs  ' Prober Center Position (microns) - reference die offset
+            RefYDieImgPos = CSng(Mid(WPos(0), 2, Len(WPos(0)) - 1)) / 10
+            RefXDieImgPos = CSng(WPos(1)) / 10
+            WPosX = objProber.WCenter.X - objWaferDesc.RefDieXOffs  ' Prober Center Position (microns) - reference die offset
+            WPosY = objProber.WCenter.Y - objWaferDesc.RefDieYOffs  ' Prober Center Position (microns) - reference die offset
 
-        ' Here the offset is image position minus wafer position, the opposite order from the
-        ' block calculation in cmdCalculateRefXYPos.
-        TxtBxRefDieXoffset.Text = CStr(RefXDieImgPos - WPosX)
-        TxtBxRefDieYoffset.Text = CStr(RefYDieImgPos - WPosY)
-        ' The same offsets go into block 0 and into the ln fields that form load shows.
-        objWaferDesc.Blocks(0).About.ColRefOffset = RefXDieImgPos - WPosX
-        objWaferDesc.Blocks(0).About.RowRefOffset = RefYDieImgPos - WPosY
-        objWaferDesc.lnRefDieXOffs = RefXDieImgPos - WPosX
-        objWaferDesc.lnRefDieYOffs = RefYDieImgPos - WPosY
-
-
+            ' Here the offset is image position minus wafer position, the opposite order from the
+            ' block calculation in cmdCalculateRefXYPos.
+            TxtBxRefDieXoffset.Text = CStr(RefXDieImgPos - WPosX)
+            TxtBxRefDieYoffset.Text = CStr(RefYDieImgPos - WPosY)
+            ' The same offsets go into block 0 and into the ln fields that form load shows.
+            objWaferDesc.Blocks(0).About.ColRefOffset = RefXDieImgPos - WPosX
+            objWaferDesc.Blocks(0).About.RowRefOffset = RefYDieImgPos - WPosY
+            objWaferDesc.lnRefDieXOffs = RefXDieImgPos - WPosX
+            objWaferDesc.lnRefDieYOffs = RefYDieImgPos - WPosY
+        Catch ex As Exception
+            ExceptionHandler("BtnGetDieOffsets_Click", ex, ErrModId)
+        End Try
     End Sub
 
     Private Sub BtnBuildMap_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnBuildMap.Click

@@ -363,6 +363,21 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
+    Public Sub J14_J16_DieOffsetsWithNoProberReply_AreReported()
+        NewBuiltSetup("o.mdb")
+        GShowForm(ModMain.gFrmWaferDescr, GetType(frmWaferDescription))
+        GShowForm(ModMain.gFrmWaferSetup, GetType(FrmWaferFileSetup))
+        ModMain.objProber.Connect(7)
+        Try
+            Click(ModMain.gFrmWaferDescr.BtnGetDieOffsets)
+            Click(ModMain.gFrmWaferSetup.BtnGetDieOffsets)
+        Finally
+            ModMain.objProber.Connect(5)
+        End Try
+        Assert.That(ModMain.QST.Messages.FindAll(Function(m) m.Contains("BtnGetDieOffsets_Click")).Count, Iz.EqualTo(2))
+    End Sub
+
+    <Test>
     Public Sub J15_DieMap_AnSQLUpdateThatDoesNotRun_IsReported()
         NewBuiltSetup("sq.mdb")
         With OpenDieMap()
