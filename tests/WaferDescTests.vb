@@ -329,6 +329,7 @@ Public Class WaferDescTests
             .TxtBxRotateXY.Text = "90"
             .LoadDieFile(dies)
             Assert.That({ .strdata(0).XLoc, .strdata(0).YLoc}, Iz.EqualTo({"0", "0"}))
+            .TxtBxRotateXY.Text = "0"
         End With
     End Sub
 
