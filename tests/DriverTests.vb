@@ -1,6 +1,6 @@
 Imports System.IO
 
-' The host's calls into Driver (J1, J2, J4, J5) and the tester settings file (J21).
+' The host's calls into Driver and the tester settings file.
 <TestFixture>
 Public Class DriverTests
 
@@ -103,7 +103,7 @@ Public Class DriverTests
     End Sub
 
     <Test>
-    Public Sub J4_MagnetCooling_IsTrueOnceCooledAndFalseWhenAborted()
+    Public Sub MagnetCooling_IsTrueOnceCooledAndFalseWhenAborted()
         StartAddIn()
         Host.PSBoardParameters.MagnetRes = 5
         Assert.That(objTester.MagnetOverHeatDelayRoutine(10, 5, 0), Iz.True)

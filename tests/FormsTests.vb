@@ -19,7 +19,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J12_SetPt1ThenSetPt2_GiveThePitchFromTheProberPositions()
+    Public Sub SetPt1ThenSetPt2_GiveThePitchFromTheProberPositions()
         Dim x1, y1, x2, y2 As Single
         ModMain.objProber.HandleUnproccessedSRQs()
         Assert.That(ModMain.objProber.Start(), Iz.True)
@@ -40,7 +40,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J12_ABlankArcRadius_IsReportedAndKeepsTheRadius()
+    Public Sub ABlankArcRadius_IsReportedAndKeepsTheRadius()
         ModMain.objProber.BrokenBarRadius = 700
         ModMain.gfrmMain.txtArcRadius.Text = ""
         Raise(ModMain.gfrmMain.txtArcRadius, "OnLeave", EventArgs.Empty)
@@ -49,7 +49,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J12_SetPt2WithOneSlider_LeavesThePitch()
+    Public Sub SetPt2WithOneSlider_LeavesThePitch()
         ModMain.objProber.BrokenBarNumSliders = 1
         ModMain.objProber.BrokenBarXPitch = 123
         Click(ModMain.gfrmMain.cmdSetPt2)
@@ -57,7 +57,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J23_BarSetupEntry_ChangesDieXYPositionOfAnArcBlock()
+    Public Sub BarSetupEntry_ChangesDieXYPositionOfAnArcBlock()
         Dim blk As New clsBlock With {.About = New clsBlockInfo With {.Rows = 5, .RowPitch = 1000, .ColPitch = 500}}
         Dim before, after As PointF
         ModMain.objWaferDesc = New clsWaferDesc With {.Blocks = {blk}}
@@ -87,7 +87,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J22_Diagnostics_ShowsProberValuesAndCommandReply()
+    Public Sub Diagnostics_ShowsProberValuesAndCommandReply()
         ModMain.gfrmMain.mnuDiagnostics_Click(Nothing, EventArgs.Empty)
         With ModMain.gFrmDiag
             Assert.That(.TxtProberID.Text, Iz.Not.Empty.And.EqualTo(ModMain.objProber.GetProberID()))
@@ -101,7 +101,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J24_ProbeCardChange_ShowsTheAlignmentResult()
+    Public Sub ProbeCardChange_ShowsTheAlignmentResult()
         Dim raw As String = ""
         Click(ModMain.gfrmPCAlign.BtnProbeCardChange)
         ModMain.objProber.GetProbeCardAllignResult(raw)
@@ -114,7 +114,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J17_ApplyLayout_NumbersTheSitesDownEachColumnAtEveryApply()
+    Public Sub ApplyLayout_NumbersTheSitesDownEachColumnAtEveryApply()
         ModMain.gfrmMain.mnuProbeCardLayout_Click(Nothing, EventArgs.Empty)
         With ModMain.gfrmProbeCard
             .TxtNumRows.Text = "2"
@@ -140,7 +140,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J6_ZupOnAHotChuck_AsksWhetherTheCardWasAlignedAtThatTemperature()
+    Public Sub ZupOnAHotChuck_AsksWhetherTheCardWasAlignedAtThatTemperature()
         ModMain.QST.MsgBoxAnswer = MsgBoxResult.No
         ModMain.objProber.SetWaferTemp(80)
         Try
@@ -152,7 +152,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J12_BrokenBarMode_ShowsItsFrameInFrontWithTheStoredSliderCount()
+    Public Sub BrokenBarMode_ShowsItsFrameInFrontWithTheStoredSliderCount()
         ModMain.objProber.BrokenBar = False
         ModMain.objProber.BrokenBarNumSliders = 50
         ModMain.gfrmMain.Dispose()
@@ -166,7 +166,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J18_ProbeCardAlign_UpAndDownSetTheFrontEndBoard()
+    Public Sub ProbeCardAlign_UpAndDownSetTheFrontEndBoard()
         StartAddIn()
         GShowForm(ModMain.gfrmPCAlign, GetType(frmProbeCardAlign))
         With ModMain.QST.Barx2G3Parameters
@@ -178,7 +178,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J21_TesterOptions_ShowsTheStoredPreProbeDelayAndReportsABlankAddress()
+    Public Sub TesterOptions_ShowsTheStoredPreProbeDelayAndReportsABlankAddress()
         ModMain.objTester.preprobedelay = 250
         ModMain.objTester.GPIBaddress = 5
         ModMain.gfrmTesterOpt.Dispose()
@@ -191,7 +191,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J13_VideoSwitch_WithTheOption_ShowsAndHidesTheScreen()
+    Public Sub VideoSwitch_WithTheOption_ShowsAndHidesTheScreen()
         StartAddIn()
         ModMain.gfrmMain.cmdVideo.Checked = False
         Dim opt As Object = ModMain.QST.HOptionManager.GetPointerByFunction("AlignVideo")
@@ -204,7 +204,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J13_VideoSwitch_WithoutTheOption_DoesNothing()
+    Public Sub VideoSwitch_WithoutTheOption_DoesNothing()
         ModMain.objVideo.Terminate()
         ModMain.gfrmMain.cmdVideo.Checked = Not ModMain.gfrmMain.cmdVideo.Checked
         ModMain.objVideo.ShowControlWindow()
@@ -212,7 +212,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J18_ProbeCardAlign_XStepsMoveTheStageAndBack_ABlankStepOrTargetIsReported()
+    Public Sub ProbeCardAlign_XStepsMoveTheStageAndBack_ABlankStepOrTargetIsReported()
         Dim x0, y0 As Single
         ModMain.objProber.HandleUnproccessedSRQs()
         Assert.That(ModMain.objProber.Start(), Iz.True)
@@ -235,7 +235,7 @@ Public Class FormsTests
     End Sub
 
     <Test>
-    Public Sub J20_ProbeTipClean_CleansAtTheTouchdownCountOnlyWhenOnInTests()
+    Public Sub ProbeTipClean_CleansAtTheTouchdownCountOnlyWhenOnInTests()
         With ModMain.objProber
             .HandleUnproccessedSRQs()
             .ProbeTipCleanEnabled = True

@@ -1,7 +1,8 @@
 ''' <summary>
-''' The prober class as the add-in uses it (J6, J7, J9, J19 and the moves), connected with Connect at
-''' the shipped GPIB address, against the stand-in prober. Each test leaves the prober with a wafer
-''' loaded and in the probe state, as it is found.
+''' The prober class as the add-in uses it (start and stop, probing, temperature, wafer handling, the
+''' interface form and the moves), connected with Connect at the shipped GPIB address, against the
+''' stand-in prober. Each test leaves the prober with a wafer loaded and in the probe state, as it is
+''' found.
 ''' </summary>
 <TestFixture>
 Public Class ProberTests
@@ -20,7 +21,7 @@ Public Class ProberTests
     End Sub
 
     <Test>
-    Public Sub J6_StartProbeUnprobeStop_FollowTheProberState()
+    Public Sub StartProbeUnprobeStop_FollowTheProberState()
         Dim touchdowns As Integer = objProber.ProbeTipCleanTouchdownCount
         Assert.That(objProber.CheckIfProberInProbeState(), Iz.True)
         objProber.setFeducial()
@@ -51,7 +52,7 @@ Public Class ProberTests
     End Sub
 
     <Test>
-    Public Sub J6_StoppedProber_GivesNoSrqSoTheProbeStateCheckTimesOut()
+    Public Sub StoppedProber_GivesNoSrqSoTheProbeStateCheckTimesOut()
         objProber.StopProber()
         Assert.That(objProber.CheckIfProberInProbeState(), Iz.False)
         Assert.That(objProber.Probe(True), Iz.False)
@@ -65,7 +66,7 @@ Public Class ProberTests
     End Sub
 
     <Test>
-    Public Sub J7_SetTemperature_IsWhatTheNextReadGives()
+    Public Sub SetTemperature_IsWhatTheNextReadGives()
         Assert.That(objProber.SetWaferTemp(31.5), Iz.True)
         Assert.That(objProber.GetWaferTemp(), Iz.EqualTo(31.5))
         Assert.That(objProber.GetWaferTempAsString(), Iz.EqualTo("31.5"))
@@ -74,7 +75,7 @@ Public Class ProberTests
     End Sub
 
     <Test>
-    Public Sub J9_LoadUnloadEndLotAndSetFiducial()
+    Public Sub LoadUnloadEndLotAndSetFiducial()
         Dim cst As String = ""
         Dim x0, y0, x1, y1, rx, ry As Single
         Assert.That(objProber.LoadWafer(True), Iz.True)
@@ -105,7 +106,7 @@ Public Class ProberTests
     End Sub
 
     <Test>
-    Public Sub J19_ProberInterface_ShowsTheProberState()
+    Public Sub ProberInterface_ShowsTheProberState()
         objProber.SetWaferTemp(27.5)
         Dim cst As String = ""
         objProber.GetCassetteStatus(cst)
@@ -121,7 +122,7 @@ Public Class ProberTests
     End Sub
 
     <Test>
-    Public Sub J8_MoveInBlock_ReportsThePositionOfTheDieAskedFor()
+    Public Sub MoveInBlock_ReportsThePositionOfTheDieAskedFor()
         Dim saved As clsWaferDesc = objWaferDesc
         Dim blk As New clsBlock With {.About = New clsBlockInfo With {.Rows = 5, .Columns = 5, .RowPitch = 1500, .ColPitch = 1000}}
         Dim die As PointF

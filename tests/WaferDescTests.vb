@@ -68,7 +68,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J14_BuildWaferSetup_GivesOneChildBlockPerParentDie()
+    Public Sub BuildWaferSetup_GivesOneChildBlockPerParentDie()
         Dim w = NewBuiltSetup("b.mdb")
         Assert.That(w.Blocks.Length, Iz.EqualTo(7))
         Assert.That(w.Blocks(0).About.Children, Iz.EqualTo(1))
@@ -85,7 +85,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J10_NewSaveSaveAsReopen_KeepsStructuresMapsAndOutcomes()
+    Public Sub NewSaveSaveAsReopen_KeepsStructuresMapsAndOutcomes()
         Dim w = NewBuiltSetup("a.mdb")
         w.Blocks(3).TestOutcome(New Point(1, 1)) = 4
         w.Blocks(3).DieON(New Point(0, 1)) = False
@@ -130,7 +130,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J10_NewSetup_HasABlockAndThenOpensWithoutAnError()
+    Public Sub NewSetup_HasABlockAndThenOpensWithoutAnError()
         KeepingSettings(
             Sub()
                 StartAddIn()
@@ -149,7 +149,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J10_OpeningAFileThatIsNoSetup_KeepsTheOpenSetup()
+    Public Sub OpeningAFileThatIsNoSetup_KeepsTheOpenSetup()
         Dim w = NewBuiltSetup("k.mdb")
         Dim bad As String = Path.Combine(Dir, "notasetup.mdb")
         File.WriteAllText(bad, "not a wafer setup")
@@ -161,7 +161,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J10_MapStoredBeforeStructureShrank_StillRestores()
+    Public Sub MapStoredBeforeStructureShrank_StillRestores()
         Dim w = NewBuiltSetup("s.mdb")
         w.MapCrossRefXAR.Add(New clsWaferDesc.clsWaferMapItem With {.MapName = "Alt", .MapNumber = 2})
         ModMain.objTester.WaferMapNumber = 2
@@ -175,7 +175,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J14_MapFromFile_BuildsOneBlockOfTheFileDies()
+    Public Sub MapFromFile_BuildsOneBlockOfTheFileDies()
         Dim w = NewBuiltSetup("f.mdb")
         w.LoadMapFromFile = True
         ' Build Map, as frmWaferDescription does it: all structures but block 0's go.
@@ -201,7 +201,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J11_TotalSelected_CountsEnabledUntestedLeafDies()
+    Public Sub TotalSelected_CountsEnabledUntestedLeafDies()
         Dim w = NewBuiltSetup("t.mdb")
         w.Blocks(0).DieON(New Point(0, 0)) = False ' disables child block 1
         w.Blocks(2).DieON(New Point(0, 0)) = False
@@ -211,7 +211,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J15_SQLUpdateAndApplyToAll()
+    Public Sub SQLUpdateAndApplyToAll()
         Dim w = NewBuiltSetup("q.mdb")
         w.StoreParameters(2)
         w.SQLUpdate("DieSkip=1, TestOutcome=3 WHERE DieRow=1 OR DieCol=0", 2)
@@ -229,7 +229,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J15_DieMap_ShowsTheEnablesOfTheBlock()
+    Public Sub DieMap_ShowsTheEnablesOfTheBlock()
         Dim w = NewBuiltSetup("e.mdb")
         w.Blocks(0).DieON(New Point(1, 2)) = False
         With OpenDieMap().grdDieMap
@@ -243,7 +243,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J15_DieMap_ACellTickedByHandReachesTheBlock()
+    Public Sub DieMap_ACellTickedByHandReachesTheBlock()
         Dim w = NewBuiltSetup("h.mdb")
         With OpenDieMap().grdDieMap
             .CurrentCell = .Item(2, 1)
@@ -256,7 +256,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J15_DieMap_GoChildOpensTheChildUnderTheCurrentCell_GoParentOnlyAListedParent()
+    Public Sub DieMap_GoChildOpensTheChildUnderTheCurrentCell_GoParentOnlyAListedParent()
         Dim w = NewBuiltSetup("g.mdb")
         With w.AddWFStructure
             .StrName = "Mark" : .Prefix = "M" : .Rows = 1 : .Columns = 1
@@ -275,7 +275,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J15_DieMap_PasteOfASmallerBlocksMap_LeavesTheDiesItLacks()
+    Public Sub DieMap_PasteOfASmallerBlocksMap_LeavesTheDiesItLacks()
         Dim w = NewBuiltSetup("c2.mdb")
         w.Blocks(1).DieON(New Point(0, 0)) = False
         With OpenDieMap()
@@ -289,7 +289,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J15_DieMap_PreviewLandsOnTheCurrentDie()
+    Public Sub DieMap_PreviewLandsOnTheCurrentDie()
         Dim w = NewBuiltSetup("v.mdb")
         With w.GetWaferStructure(0, "Bar")
             .ColPitch = 20000 : .RowPitch = 20000
@@ -306,7 +306,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J16_WaferSetupBuildMap_PlacesTheFileDiesAroundTheChosenRefDie()
+    Public Sub WaferSetupBuildMap_PlacesTheFileDiesAroundTheChosenRefDie()
         NewBuiltSetup("w.mdb")
         Dim dies As String = Path.Combine(Dir, "dies.txt")
         File.WriteAllLines(dies, {"REFDIE", "Name:D1", "X:1000", "Y:2000", "DIESTOTEST", "NAME,XLOC,YLOC", "D1,1000,2000", "D2,3000,2500", "D3,5000,4000", "D4,7000,9000"})
@@ -334,7 +334,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J14_DieFileWithADieAtTheOriginAndATrailingBlankLine_LoadsEveryDie()
+    Public Sub DieFileWithADieAtTheOriginAndATrailingBlankLine_LoadsEveryDie()
         NewBuiltSetup("d.mdb")
         Dim dies As String = Path.Combine(Dir, "dies.txt")
         File.WriteAllLines(dies, {"REFDIE", "Name:D0", "X:0", "Y:0", "DIESTOTEST", "NAME,XLOC,YLOC", "D0,0,0", "D1,1000,0", ""})
@@ -350,7 +350,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J14_DescribeWafer_ABlankNumberBoxIsReportedAndChangesNothing()
+    Public Sub DescribeWafer_ABlankNumberBoxIsReportedAndChangesNothing()
         Dim w = NewBuiltSetup("bx.mdb")
         GShowForm(ModMain.gFrmWaferDescr, GetType(frmWaferDescription))
         With ModMain.gFrmWaferDescr
@@ -364,7 +364,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J14_J16_DieOffsetsWithNoProberReply_AreReported()
+    Public Sub DieOffsetsWithNoProberReply_AreReported()
         NewBuiltSetup("o.mdb")
         GShowForm(ModMain.gFrmWaferDescr, GetType(frmWaferDescription))
         GShowForm(ModMain.gFrmWaferSetup, GetType(FrmWaferFileSetup))
@@ -379,7 +379,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J15_DieMap_AnSQLUpdateThatDoesNotRun_IsReported()
+    Public Sub DieMap_AnSQLUpdateThatDoesNotRun_IsReported()
         NewBuiltSetup("sq.mdb")
         With OpenDieMap()
             .txtSQLSelect.Text = "NoSuchColumn=1 WHERE DieRow=0"
@@ -389,7 +389,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J8_MoveToBlockList_KeepsTheChosenBlockWhenTheFormComesBack()
+    Public Sub MoveToBlockList_KeepsTheChosenBlockWhenTheFormComesBack()
         NewBuiltSetup("l.mdb")
         ModMain.objProber.CurrentBlock = 0 ' a parent block, which the list does not hold
         Raise(ModMain.gfrmMain, "OnActivated", EventArgs.Empty)
@@ -399,7 +399,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J8_MapFileMode_ForwardStepReachesTheLastDieOfTheFile()
+    Public Sub MapFileMode_ForwardStepReachesTheLastDieOfTheFile()
         StartAddIn().ShowUserMenu()
         NewBuiltSetup("mf.mdb")
         Dim dies As String = Path.Combine(Dir, "dies.txt")
@@ -417,7 +417,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J3_MechDriverSetupOfTheWholeWafer_TestsEveryEnabledDieOfEveryBlock()
+    Public Sub MechDriverSetupOfTheWholeWafer_TestsEveryEnabledDieOfEveryBlock()
         Dim w = NewBuiltSetup("r.mdb")
         w.Blocks(3).DieON(New Point(1, 0)) = False
         StartMechDriverRun(w, 1)
@@ -436,7 +436,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J4_CassetteRun_TestsTheNextWaferAndGoesOn()
+    Public Sub CassetteRun_TestsTheNextWaferAndGoesOn()
         Dim w = NewBuiltSetup("c.mdb")
         For c As Integer = 1 To 5
             w.Blocks(0).DieON(New Point(c \ 3, c Mod 3)) = False ' one child block is left
@@ -459,7 +459,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J4_FindNextEnabledSlider_SkipsDisabledTestedAndParentBlocks()
+    Public Sub FindNextEnabledSlider_SkipsDisabledTestedAndParentBlocks()
         Dim w = NewBuiltSetup("n.mdb")
         Dim b, x, y As Short
         w.Blocks(1).DieON(New Point(0, 0)) = False
@@ -484,7 +484,7 @@ Public Class WaferDescTests
     End Sub
 
     <Test>
-    Public Sub J3_MechDriverSetup_ListsAndOpensByUserBlockName()
+    Public Sub MechDriverSetup_ListsAndOpensByUserBlockName()
         Dim w = NewBuiltSetup("m.mdb")
         w.Blocks(0).DieON(New Point(0, 0)) = False
         w.StoreParameters(-1)
