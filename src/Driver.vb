@@ -37,14 +37,14 @@ Public Class Driver
         End Get
     End Property
 
-    Public Sub UpdateUserFeedback(ByRef lastUserFeeback As String, ByRef prg As Single) Implements iHOption.UpdateUserFeedback
+    Public Sub UpdateUserFeedback(ByRef lastUserFeedback As String, ByRef prg As Single) Implements iHOption.UpdateUserFeedback
         Dim obj As Object
 
         Try
             ' Notifiers are late-bound and must expose Message and Progress. One failing notifier
             ' stops the rest from being updated.
             For Each obj In Notifier
-                obj.Message = lastUserFeeback
+                obj.Message = lastUserFeedback
                 obj.Progress = prg
             Next obj
         Catch ex As Exception
@@ -59,7 +59,7 @@ Public Class Driver
     End Sub
 
 
-    Public Sub Initialize3(ByVal str_Renamed As String, ByRef q As Object) Implements iHOption.Initialize3
+    Public Sub Initialize3(ByVal str As String, ByRef q As Object) Implements iHOption.Initialize3
         Dim userFeedback As String
         Dim progress As Single
 
@@ -208,7 +208,7 @@ Public Class Driver
     Sub ProductionTestEvents_RunTestTerminate() Implements ihCallBacks.ProductionTestEvents_RunTestTerminate
 
         Try
-            Dim wafer As Short
+            Dim blockIdx As Short
             Dim xDie, yDie As Short
             Dim MagRes As Single
 
@@ -231,8 +231,8 @@ Public Class Driver
                 End If
             End If
 
-            ' Automatic die advance happens only at security level 0.
-            If QST.QuasiParameters.SecurityLevel = 0 Then
+            ' Automatic die advance happens only at the engineer security level.
+            If QST.QuasiParameters.SecurityLevel = enumSecurityLevel.Engineer Then
                 QST.QuasiParameters.ExecutionPending = False
                 xDie = 0
                 yDie = 0
@@ -240,18 +240,18 @@ Public Class Driver
                 ' Values above 0 walk every block. With 2, reaching the end re-arms the restart
                 ' timer so the next start loads a new wafer.
                 If objProber.TestAllBlocks > 0 Then
-                    wafer = 0
-                    If objWaferDesc.FindNextEnabledSlider(wafer, xDie, yDie) Then
-                        If wafer <> objProber.CurrentBlock Then
+                    blockIdx = 0
+                    If objWaferDesc.FindNextEnabledSlider(blockIdx, xDie, yDie) Then
+                        If blockIdx <> objProber.CurrentBlock Then
                             objWaferDesc.StoreParameters(objProber.CurrentBlock) 'Save all grades before advancing to the next block
                             ' A block change ends this run through BreakProduction and restarts on
                             ' the new block from the timer. GStartNextBlock makes the restart skip
                             ' the temperature prompt, the wafer load and the block reset.
                             GStartNextBlock = True
                         End If
-                        objProber.CurrentBlock = wafer
+                        objProber.CurrentBlock = blockIdx
                         objProber.CurDieVector = New Point(xDie, yDie)
-                        objProber.EnableHeads(wafer, xDie, yDie)
+                        objProber.EnableHeads(blockIdx, xDie, yDie)
 
                         ' CurrentHeadInitiate moves the prober whenever NeedToMove is set, even if
                         ' the head number equals the current die coordinate. The flag is cleared
@@ -281,17 +281,17 @@ Public Class Driver
                     End If
                 Else
 
-                    wafer = objProber.CurrentBlock
-                    ' The search starts in the current block, and wafer is ByRef. If it comes back
+                    blockIdx = objProber.CurrentBlock
+                    ' The search starts in the current block, and blockIdx is ByRef. If it comes back
                     ' changed, the block ran out of sliders. Its grades are stored, and production
                     ' breaks instead of moving into the next block.
-                    Dim found As Boolean = objWaferDesc.FindNextEnabledSlider(wafer, xDie, yDie)
-                    If wafer <> objProber.CurrentBlock Then
+                    Dim found As Boolean = objWaferDesc.FindNextEnabledSlider(blockIdx, xDie, yDie)
+                    If blockIdx <> objProber.CurrentBlock Then
                         objWaferDesc.StoreParameters(objProber.CurrentBlock) 'Save all grades before advancing to the next block
                     End If
-                    If found And wafer = objProber.CurrentBlock Then
+                    If found And blockIdx = objProber.CurrentBlock Then
                         objProber.CurDieVector = New Point(xDie, yDie)
-                        objProber.EnableHeads(wafer, xDie, yDie)
+                        objProber.EnableHeads(blockIdx, xDie, yDie)
 
                         ' Same forced-move window as the all-blocks path above: NeedToMove is only
                         ' True around this CurrentHead assignment.
@@ -425,7 +425,7 @@ Public Class Driver
         Dim Direction As Short
         Dim buff As PointF
         Dim value As Single
-        Dim maxymaxdis As Short
+        Dim headDistance As Short
 
         Try
 
@@ -477,18 +477,18 @@ Public Class Driver
                     ' hd minus the current die coordinate gives the signed distance. Math.Sign
                     ' then reduces it to -1, 0 or +1. A distance of 0 never sets
                     ' directiveSwitched.
-                    maxymaxdis = CShort(hd - objProber.CurDieVector.Y)
-                    Direction = CShort(Math.Sign(maxymaxdis))
+                    headDistance = CShort(hd - objProber.CurDieVector.Y)
+                    Direction = CShort(Math.Sign(headDistance))
                 Else
-                    maxymaxdis = CShort(hd - objProber.CurDieVector.X)
-                    Direction = CShort(Math.Sign(maxymaxdis))
+                    headDistance = CShort(hd - objProber.CurDieVector.X)
+                    Direction = CShort(Math.Sign(headDistance))
                 End If
                 ' And binds tighter than Or here, so this reads (odd head moving up) or (even head
                 ' moving down). With RowThenCol, hd=3 on die Y=2 gives distance 1 and direction
                 ' +1, so the direction is switched. hd=4 on Y=5 gives -1 and direction -1, also
                 ' switched. A distance of 2 or more never switches.
                 If (hd Mod 2) <> 0 And Direction = 1 Or (hd Mod 2) = 0 And Direction = -1 Then
-                    If Math.Abs(maxymaxdis) <= 1 Then
+                    If Math.Abs(headDistance) <= 1 Then
                         directiveSwitched = True
                     End If
                 End If
@@ -524,8 +524,8 @@ Public Class Driver
                     End If
 
 
-                    ' At level 0 the automatic log change is turned off for each moved head.
-                    If QST.QuasiParameters.SecurityLevel = 0 Then
+                    ' At the engineer level the automatic log change is turned off for each moved head.
+                    If QST.QuasiParameters.SecurityLevel = enumSecurityLevel.Engineer Then
                         objProber.AutoLogChange(False)
                     End If
                     objProber.GetXYPositionInBlock(buff, CType(Nothing, Nullable(Of Point)), -1)
@@ -554,7 +554,7 @@ Public Class Driver
                         Exit Sub
                     End If
 
-                    If QST.QuasiParameters.SecurityLevel = 0 Then
+                    If QST.QuasiParameters.SecurityLevel = enumSecurityLevel.Engineer Then
                         objProber.AutoLogChange(False)
                     End If
                     objProber.GetXYPositionInBlock(buff, CType(Nothing, Nullable(Of Point)), -1)
@@ -626,10 +626,10 @@ Public Class Driver
 
     Sub StartStopDeviceInitiate(ByRef state As Boolean) Implements ihCallBacks.StartStopDeviceInitiate
         Dim i As Integer
-        Dim xdie, ydie, wafer As Short
+        Dim xdie, ydie, blockIdx As Short
         Dim buffer As PointF
 
-        Dim userFeedback As String = "", loutt As Double
+        Dim partId As String = "", waferTemp As Double
         Try
 
             ' LED power goes off on every start and stop, even when events are ignored.
@@ -654,10 +654,10 @@ Public Class Driver
             If state = False Then
                 QST.QuasiParameters.ConnectDevice(enumDevice.Biaspoint)
             Else
-                loutt = objProber.GetWaferTemp()
+                waferTemp = objProber.GetWaferTemp()
                 ' Above 50 °C the operator is asked about probe card alignment. Block-change
                 ' restarts skip this check.
-                If loutt > 50.0# And Not GStartNextBlock Then
+                If waferTemp > 50.0# And Not GStartNextBlock Then
                     ' The warning can be turned off only in mode 2.
                     If objTester.DisableTemperatureWarning And objProber.TestAllBlocks = 2 Then
                         If Not gfrmMain.sbar Is Nothing Then
@@ -668,7 +668,7 @@ Public Class Driver
                         ' OperatorModeProduction(True) resets the flag. Later starts show only an
                         ' OK message.
                         SuppressTempMsg = True
-                        If gUserMSGBox("Did you align probecard at temperature " & loutt.ToString("F0") & Chr(186) & "C", MsgBoxStyle.YesNo, "Temperature Control") = MsgBoxResult.No Then
+                        If gUserMSGBox("Did you align probecard at temperature " & waferTemp.ToString("F0") & Chr(186) & "C", MsgBoxStyle.YesNo, "Temperature Control") = MsgBoxResult.No Then
                             ' A No answer refuses the start and opens the probe card alignment
                             ' form.
                             state = False
@@ -685,7 +685,7 @@ Public Class Driver
                             Exit Sub
                         End If
                     Else
-                        gUserMSGBox("Wafer temperature is " & loutt.ToString("F0") & Chr(186) & "C", MsgBoxStyle.OkOnly, "SolbeZa")
+                        gUserMSGBox("Wafer temperature is " & waferTemp.ToString("F0") & Chr(186) & "C", MsgBoxStyle.OkOnly, "SolbeZa")
                     End If
                 End If
 
@@ -720,7 +720,7 @@ Public Class Driver
                     Case enumSecurityLevel.Engineer
                         ' begin wafer here
                         If objProber.TestAllBlocks > 0 And Not GStartNextBlock Then
-                            wafer = 0
+                            blockIdx = 0
                             xdie = 0
                             ydie = 0
                             If objProber.TestAllBlocks = 2 Then ' function in prod for new wafer
@@ -736,20 +736,20 @@ Public Class Driver
                             End If
                             'The timer should be enabled after new wafer loaded is called here
                             objProber.AutoLogChange(True)
-                            userFeedback = objProber.getWaferPartId
-                            If objWaferDesc.FindNextEnabledSlider(wafer, xdie, ydie) Then
-                                If wafer <> objProber.CurrentBlock Then
+                            partId = objProber.getWaferPartId
+                            If objWaferDesc.FindNextEnabledSlider(blockIdx, xdie, ydie) Then
+                                If blockIdx <> objProber.CurrentBlock Then
                                     objWaferDesc.StoreParameters(objProber.CurrentBlock) 'Save all grades before advancing to the next block
                                 End If
-                                objProber.CurrentBlock = wafer
+                                objProber.CurrentBlock = blockIdx
                                 objProber.CurDieVector = New Point(xdie, ydie)
-                                objProber.EnableHeads(wafer, xdie, ydie)
+                                objProber.EnableHeads(blockIdx, xdie, ydie)
                                 If objWaferDesc.ProductionOrder = clsWaferDesc.ProdOrder.RowThenCol Then
                                     ' One sequencer cycle per row in RowThenCol order, otherwise
                                     ' one per column. A block with 8 rows gives 8 cycles.
-                                    i = objWaferDesc.Blocks(wafer).About.Rows
+                                    i = objWaferDesc.Blocks(blockIdx).About.Rows
                                 Else
-                                    i = objWaferDesc.Blocks(wafer).About.Columns
+                                    i = objWaferDesc.Blocks(blockIdx).About.Columns
                                 End If
                                 QST.TestSequencer.Cycles = i
                             Else
@@ -760,21 +760,21 @@ Public Class Driver
                             ' Single-block or continued run: the search may not leave the current
                             ' block. If it does, this block has no enabled slider and the start is
                             ' refused.
-                            wafer = objProber.CurrentBlock
+                            blockIdx = objProber.CurrentBlock
                             xdie = 0
                             ydie = 0
 
-                            Dim found As Boolean = objWaferDesc.FindNextEnabledSlider(wafer, xdie, ydie)
-                            If wafer <> objProber.CurrentBlock Then
+                            Dim found As Boolean = objWaferDesc.FindNextEnabledSlider(blockIdx, xdie, ydie)
+                            If blockIdx <> objProber.CurrentBlock Then
                                 objWaferDesc.StoreParameters(objProber.CurrentBlock) 'Save all grades before advancing to the next block
                             End If
-                            If found And wafer = objProber.CurrentBlock Then
+                            If found And blockIdx = objProber.CurrentBlock Then
                                 objProber.CurDieVector = New Point(xdie, ydie)
-                                objProber.EnableHeads(wafer, xdie, ydie)
+                                objProber.EnableHeads(blockIdx, xdie, ydie)
                                 If objWaferDesc.ProductionOrder = clsWaferDesc.ProdOrder.RowThenCol Then
-                                    QST.TestSequencer.Cycles = objWaferDesc.Blocks(wafer).About.Rows
+                                    QST.TestSequencer.Cycles = objWaferDesc.Blocks(blockIdx).About.Rows
                                 Else
-                                    QST.TestSequencer.Cycles = objWaferDesc.Blocks(wafer).About.Columns
+                                    QST.TestSequencer.Cycles = objWaferDesc.Blocks(blockIdx).About.Columns
                                 End If
                             Else
                                 gUserMSGBox("Enable at least one head in block " & objProber.CurrentBlock.ToString, MsgBoxStyle.OkOnly, "SolbeZa")
@@ -783,7 +783,7 @@ Public Class Driver
 
                         End If
                     Case enumSecurityLevel.Operator
-                        userFeedback = objProber.getWaferPartId
+                        partId = objProber.getWaferPartId
                         QST.DesignatorsParameters.RedimDesignators()
                         If Not gOneSliderMode Then
                             If objWaferDesc.ProductionOrder = clsWaferDesc.ProdOrder.RowThenCol Then
@@ -815,18 +815,18 @@ Public Class Driver
                             objProber.GetXYPositionInBlock(buffer, CType(Nothing, Nullable(Of Point)), -1)
                             QST.QuasiParameters.PartReference(0) = "X=" & buffer.X & ";Y=" & buffer.Y & ";"
                             If objTester.PrbBothChannels Then
-                                QST.DesignatorsParameters.HdSerNumber(0, 1) = userFeedback
+                                QST.DesignatorsParameters.HdSerNumber(0, 1) = partId
                                 QST.OptionsParameters.hdSelect(0, 2) = objWaferDesc.GetHeadSN(objProber.CurDieVector, objProber.CurrentBlock)
                                 QST.OptionsParameters.hdSelect(0, 5) = 0
                                 QST.OptionsParameters.hdSelect(0, 4) = 1
 
-                                QST.DesignatorsParameters.HdSerNumber(1, 1) = userFeedback
+                                QST.DesignatorsParameters.HdSerNumber(1, 1) = partId
                                 QST.OptionsParameters.hdSelect(1, 2) = objWaferDesc.GetHeadSN(objProber.CurDieVector, objProber.CurrentBlock)
                                 QST.OptionsParameters.hdSelect(1, 5) = 1
                                 QST.OptionsParameters.hdSelect(1, 4) = 0
                             Else
 
-                                QST.DesignatorsParameters.HdSerNumber(0, 1) = userFeedback
+                                QST.DesignatorsParameters.HdSerNumber(0, 1) = partId
                                 QST.OptionsParameters.hdSelect(0, 2) = objWaferDesc.GetHeadSN(objProber.CurDieVector, objProber.CurrentBlock)
                                 QST.OptionsParameters.hdSelect(0, 5) = objTester.ChToProbe  ' 0 = ch0, 1 = ch1
                                 QST.OptionsParameters.hdSelect(0, 4) = 0
@@ -835,9 +835,9 @@ Public Class Driver
                         ' Operator mode always runs one cycle.
                         QST.TestSequencer.Cycles = 1
                 End Select
-                ' On the engineer path that continues the current block, userFeedback is never
+                ' On the engineer path that continues the current block, partId is never
                 ' filled, so PartID is set to an empty string.
-                QST.SystemParameters.PartID = userFeedback
+                QST.SystemParameters.PartID = partId
                 ' Clears any abort left from a previous run before the first head is selected.
                 QST.QuasiParameters.AbortTest = False
                 ' CurrentHeadInitiate ignores head changes while this is False, so a refused start

@@ -124,20 +124,20 @@ Module ModMain
 		Dim resp As Short
 		Try
 			If objTester.RestoreParameters Then
-				Dim llp As Boolean
-				llp = False
-				' Retry (4) checks again for the file. Cancel (2) substitutes generic.mdb and ends
-				' the loop without checking that this file exists.
+				Dim setupFileFound As Boolean
+				setupFileFound = False
+				' Retry checks again for the file. Cancel substitutes generic.mdb and ends the loop
+				' without checking that this file exists.
 				Do
 					If Not System.IO.File.Exists(objTester.WaferSetupFile) Then
 						resp = gUserMSGBox("Wafer Setup File: " & objTester.WaferSetupFile & " Does not exist", MsgBoxStyle.RetryCancel, "Database Load Error")
-						If resp = 2 Then
+						If resp = MsgBoxResult.Cancel Then
 							objTester.WaferSetupFile = AppDataPath & "\generic.mdb"
 						End If
 					Else
-						llp = True
+						setupFileFound = True
 					End If
-				Loop While resp = 4 And Not llp
+				Loop While resp = MsgBoxResult.Retry And Not setupFileFound
 				objWaferDesc.SetDBase(objTester.WaferSetupFile)
 				objWaferDesc.RestoreParameters(-1)
 			End If
