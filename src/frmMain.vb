@@ -52,11 +52,11 @@ Friend Class frmMain
                 End If
             Else
                 ' In multi-slider mode the head count is the broken bar slider count, or the heads
-                ' per row (ProductionOrder 0) or per column.
+                ' per row (RowThenCol) or per column.
                 If objProber.BrokenBar Then
                     QST.SystemParameters.NumberOfHeads = objProber.BrokenBarNumSliders
                 Else
-                    If objWaferDesc.ProductionOrder = 0 Then
+                    If objWaferDesc.ProductionOrder = clsWaferDesc.ProdOrder.RowThenCol Then
                         ' left to right probe, so the sliders are barpitches
                         QST.SystemParameters.NumberOfHeads = objWaferDesc.MaxNumberofHeadsperRow
                     Else
@@ -116,7 +116,7 @@ Friend Class frmMain
     End Sub
     Private Sub cmdGoToSlider_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdGoToSlider.Click
         'Move to any die in the block
-        Dim Reply, ReplyHead As Short
+        Dim RealRow, RealCol As Short
         Dim bProbeWasUP As Boolean
         Dim OStr As String = ""
         Try
@@ -124,7 +124,7 @@ Friend Class frmMain
                 If Not objWaferDesc.LoadMapFromFile Then
                     ' Val turns non-numeric text into 0. The user row and column are converted to
                     ' real coordinates for the selected block.
-                    objWaferDesc.GetRealFromUserSTR(Val(txtXSlInBlock.Text), Val(txtYSlInBlock.Text), Reply, ReplyHead, objWaferDesc.Blocks(CrossRefAr(cmbMoveToBlock.SelectedIndex)).BlockName)
+                    objWaferDesc.GetRealFromUserSTR(Val(txtXSlInBlock.Text), Val(txtYSlInBlock.Text), RealRow, RealCol, objWaferDesc.Blocks(CrossRefAr(cmbMoveToBlock.SelectedIndex)).BlockName)
                     ' raise Z
                     bProbeWasUP = False
                     ' And does not short-circuit, so UseCustomZ and CustomZInProbeContact are
@@ -134,7 +134,7 @@ Friend Class frmMain
                         objProber.Probe(False)
                         bProbeWasUP = True
                     End If
-                    GoToSlider(CrossRefAr(cmbMoveToBlock.SelectedIndex), New Point(Reply, ReplyHead))
+                    GoToSlider(CrossRefAr(cmbMoveToBlock.SelectedIndex), New Point(RealRow, RealCol))
 
                     If bProbeWasUP Then
                         ' lower Z
@@ -143,8 +143,8 @@ Friend Class frmMain
                 Else
                     ' In map-file mode the block is always 0, and the combo index is used as the
                     ' die X.
-                    objWaferDesc.GetRealFromUserSTR(Val(txtXSlInBlock.Text), Val(txtYSlInBlock.Text), Reply, ReplyHead, objWaferDesc.MapFileList(cmbMoveToBlock.SelectedIndex).Id)
-                    GoToSlider(0, New Point(cmbMoveToBlock.SelectedIndex, ReplyHead))
+                    objWaferDesc.GetRealFromUserSTR(Val(txtXSlInBlock.Text), Val(txtYSlInBlock.Text), RealRow, RealCol, objWaferDesc.MapFileList(cmbMoveToBlock.SelectedIndex).Id)
+                    GoToSlider(0, New Point(cmbMoveToBlock.SelectedIndex, RealCol))
                 End If
             Else
                 ' Both missing conditions can be listed in one message.
@@ -159,7 +159,7 @@ Friend Class frmMain
     Private Sub cmdNextCol_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _cmdNextCol_0.Click, _cmdNextCol_1.Click
         Dim Index As Integer = Array.IndexOf(cmdNextCol, eventSender)
 
-        Dim lastHead As Short
+        Dim nextHead As Short
         Dim bProbeWasUP As Boolean
         Dim Direct As Short
         Dim OStr As String = ""
@@ -179,23 +179,23 @@ Friend Class frmMain
                         If Index = 1 Then Direct = -Direct
                         ' Columns live in CurDieVector.Y and rows in X. A first step that leaves
                         ' the block returns without moving.
-                        lastHead = .CurDieVector.Y + Direct
+                        nextHead = .CurDieVector.Y + Direct
                         ' make sure that head is exists
-                        If lastHead >= objWaferDesc.Blocks(.CurrentBlock).About.Columns Then Return
-                        If lastHead < 0 Then Return
+                        If nextHead >= objWaferDesc.Blocks(.CurrentBlock).About.Columns Then Return
+                        If nextHead < 0 Then Return
                         ' skip disabled dies if necessary
                         Do
                             ' The block's Point indexer is used here as the die's enabled flag.
                             ' With DontGoToDisabledDies on, stepping continues past disabled dies.
                             ' From column 2 stepping +1, with 3 and 4 disabled and 5 enabled, the
                             ' target is 5.
-                            If Not .DontGoToDisabledDies Or objWaferDesc.Blocks(.CurrentBlock)(New Point(.CurDieVector.X, lastHead)) Then Exit Do
-                            lastHead = lastHead + Direct
-                        Loop While lastHead < objWaferDesc.Blocks(.CurrentBlock).About.Columns And lastHead >= 0
+                            If Not .DontGoToDisabledDies Or objWaferDesc.Blocks(.CurrentBlock)(New Point(.CurDieVector.X, nextHead)) Then Exit Do
+                            nextHead = nextHead + Direct
+                        Loop While nextHead < objWaferDesc.Blocks(.CurrentBlock).About.Columns And nextHead >= 0
 
-                        ' If every die up to the block edge is disabled, lastHead has left the
+                        ' If every die up to the block edge is disabled, nextHead has left the
                         ' range and nothing moves.
-                        If lastHead < objWaferDesc.Blocks(.CurrentBlock).About.Columns And lastHead >= 0 Then
+                        If nextHead < objWaferDesc.Blocks(.CurrentBlock).About.Columns And nextHead >= 0 Then
                             ' raise Z
                             bProbeWasUP = False
                             If objProber.BrokenBar And objProber.UseCustomZ And objProber.CustomZInProbeContact Then
@@ -203,7 +203,7 @@ Friend Class frmMain
                                 bProbeWasUP = True
                             End If
                             With objProber
-                                GoToSlider(.CurrentBlock, New Point(.CurDieVector.X, lastHead))
+                                GoToSlider(.CurrentBlock, New Point(.CurDieVector.X, nextHead))
                             End With
 
                             If bProbeWasUP Then
@@ -215,15 +215,15 @@ Friend Class frmMain
                         ' In map-file mode the combo index is used as the die X. ">" (Index 1)
                         ' goes to the next entry.
                         If Index = 1 Then Direct = 1 Else Direct = -1
-                        lastHead = cmbMoveToBlock.SelectedIndex + Direct
-                        If lastHead >= cmbMoveToBlock.Items.Count Then Return
-                        If lastHead < 0 Then Return
+                        nextHead = cmbMoveToBlock.SelectedIndex + Direct
+                        If nextHead >= cmbMoveToBlock.Items.Count Then Return
+                        If nextHead < 0 Then Return
 
-                        GoToSlider(.CurrentBlock, New Point(lastHead, .CurDieVector.Y))
+                        GoToSlider(.CurrentBlock, New Point(nextHead, .CurDieVector.Y))
 
                         ' The selection is updated after the move so the combo follows the
                         ' position.
-                        cmbMoveToBlock.SelectedIndex = lastHead
+                        cmbMoveToBlock.SelectedIndex = nextHead
                     End If
 
                 Else
@@ -240,7 +240,7 @@ Friend Class frmMain
     Private Sub cmdNextRow_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _cmdNextRow_0.Click, _cmdNextRow_1.Click
         Dim Index As Integer = Array.IndexOf(cmdNextRow, eventSender)
 
-        Dim lastHead As Short
+        Dim nextHead As Short
         Dim bProbeWasUP As Boolean
         Dim Direct As Short
         Dim OStr As String = ""
@@ -259,20 +259,20 @@ Friend Class frmMain
                             Direct = 1
                         End If
                         If Index = 1 Then Direct = -Direct
-                        lastHead = .CurDieVector.X + Direct
+                        nextHead = .CurDieVector.X + Direct
                         ' make sure that head is exists
-                        If lastHead >= objWaferDesc.Blocks(.CurrentBlock).About.Rows Then Return
-                        If lastHead < 0 Then Return
+                        If nextHead >= objWaferDesc.Blocks(.CurrentBlock).About.Rows Then Return
+                        If nextHead < 0 Then Return
 
                         ' skip disabled dies if necessary
                         Do
                             ' Skips disabled dies along the row axis, stopping at the first
                             ' enabled die or at the block edge.
-                            If Not .DontGoToDisabledDies Or objWaferDesc.Blocks(.CurrentBlock)(New Point(CShort(lastHead), .CurDieVector.Y)) Then Exit Do
-                            lastHead = lastHead + Direct
-                        Loop While lastHead < objWaferDesc.Blocks(.CurrentBlock).About.Rows And lastHead >= 0
+                            If Not .DontGoToDisabledDies Or objWaferDesc.Blocks(.CurrentBlock)(New Point(nextHead, .CurDieVector.Y)) Then Exit Do
+                            nextHead = nextHead + Direct
+                        Loop While nextHead < objWaferDesc.Blocks(.CurrentBlock).About.Rows And nextHead >= 0
 
-                        If lastHead < objWaferDesc.Blocks(.CurrentBlock).About.Rows And lastHead >= 0 Then
+                        If nextHead < objWaferDesc.Blocks(.CurrentBlock).About.Rows And nextHead >= 0 Then
                             ' raise Z
                             bProbeWasUP = False
                             If objProber.BrokenBar And objProber.UseCustomZ And objProber.CustomZInProbeContact Then
@@ -282,7 +282,7 @@ Friend Class frmMain
 
                             ' Getting to the new slider
                             With objProber
-                                GoToSlider(.CurrentBlock, New Point(CShort(lastHead), .CurDieVector.Y))
+                                GoToSlider(.CurrentBlock, New Point(nextHead, .CurDieVector.Y))
                             End With
 
                             If bProbeWasUP Then
@@ -304,19 +304,13 @@ Friend Class frmMain
     End Sub
     Private Sub CmdProbe_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdProbe.Click
         Dim CurrTemp As Double
-        Dim Msg As String
-        Dim MsgStyle As MsgBoxStyle
-        Dim MsgTitle As String
         Try
 
             'check test temperature and probecard alignment temperature to warn the user
             'that he should realign the probecard
             CurrTemp = objProber.GetWaferTemp()
             If CurrTemp > 50 Then
-                Msg = "Did you align probecard at temperature " & CurrTemp.ToString("F2") & Chr(186) & "C"
-                MsgStyle = MsgBoxStyle.YesNo
-                MsgTitle = "Temperature Control"
-                If gUserMSGBox(Msg, MsgStyle, MsgTitle) = MsgBoxResult.No Then Exit Sub
+                If gUserMSGBox("Did you align probecard at temperature " & CurrTemp.ToString("F2") & Chr(186) & "C", MsgBoxStyle.YesNo, "Temperature Control") = MsgBoxResult.No Then Exit Sub
             End If
 
 
@@ -503,7 +497,7 @@ Friend Class frmMain
     ''' CrossRefAr is not filled.
     ''' </summary>
     Private Sub SubFilterBlocks()
-        Dim tmpIndex, RowBlock As Short
+        Dim tmpIndex, selectedBlock As Short
         Dim i As Short
         Dim Blockmax As Double
         Dim BlockStr As String
@@ -519,9 +513,9 @@ Friend Class frmMain
                 ' block 0 in map-file mode.
                 ReDim Preserve CrossRefAr(Blockmax)
                 If Not .LoadMapFromFile Then
-                    If cmbMoveToBlock.SelectedIndex >= 0 And cmbMoveToBlock.SelectedIndex <= Blockmax Then RowBlock = CrossRefAr(cmbMoveToBlock.SelectedIndex)
+                    If cmbMoveToBlock.SelectedIndex >= 0 And cmbMoveToBlock.SelectedIndex <= Blockmax Then selectedBlock = CrossRefAr(cmbMoveToBlock.SelectedIndex)
                 Else
-                    If cmbMoveToBlock.SelectedIndex >= 0 Then RowBlock = cmbMoveToBlock.SelectedIndex
+                    If cmbMoveToBlock.SelectedIndex >= 0 Then selectedBlock = cmbMoveToBlock.SelectedIndex
                 End If
                 tmpIndex = 0
                 cmbMoveToBlock.Items.Clear()
@@ -534,7 +528,7 @@ Friend Class frmMain
                             cmbMoveToBlock.Items.Add(BlockStr)
                             ' Records which block this combo entry points to.
                             CrossRefAr(cmbMoveToBlock.Items.Count() - 1) = i
-                            If i = RowBlock Then tmpIndex = cmbMoveToBlock.Items.Count() - 1
+                            If i = selectedBlock Then tmpIndex = cmbMoveToBlock.Items.Count() - 1
                         End If
                     Next i
                 Else
@@ -542,11 +536,11 @@ Friend Class frmMain
                         For i = 0 To .MapFileList.Count() - 1
                             BlockStr = .GetUsrBlockFromReal(.MapFileList(i).Id)
                             cmbMoveToBlock.Items.Add(BlockStr)
-                            If i = RowBlock Then tmpIndex = cmbMoveToBlock.Items.Count() - 1
+                            If i = selectedBlock Then tmpIndex = cmbMoveToBlock.Items.Count() - 1
                         Next i
                     End If
                 End If
-                ' If RowBlock is not among the listed entries, the first entry is selected. An
+                ' If selectedBlock is not among the listed entries, the first entry is selected. An
                 ' empty list gets no selection, since setting index 0 would throw.
                 If cmbMoveToBlock.Items.Count() > 0 Then cmbMoveToBlock.SelectedIndex = CInt(tmpIndex)
             End With
@@ -1033,8 +1027,8 @@ Friend Class frmMain
         Dim XYPos As PointF
         Dim DieX, DieY As Integer
         Dim PrbChangeSide As Boolean
-        Dim TmpValX, TmpValY, TmpValCoord As Short
-        Dim bMom As Boolean
+        Dim StepSign, HeadChannel, TargetCoord As Short
+        Dim bOtherAxisMoved As Boolean
         Dim bMoved As Boolean
         Try
             If StartInProgress Then
@@ -1050,10 +1044,10 @@ Friend Class frmMain
                     'prevents routine from entering infinite loop
                     NeedToMove = True
 
-                    ' With ProductionOrder 0 the heads lie along a row, so the column index
+                    ' With RowThenCol the heads lie along a row, so the column index
                     ' becomes CurrentHead. Otherwise the row index does, and NeedToMove is
                     ' cleared.
-                    If objWaferDesc.ProductionOrder = 0 Then
+                    If objWaferDesc.ProductionOrder = clsWaferDesc.ProdOrder.RowThenCol Then
                         If Not (objProber.EnableHeads(Block, CShort(DieX), CShort(DieY))) Then
                             gUserMSGBox("There are no selected sliders in the current row!", MsgBoxStyle.OkOnly, "SolbeZa")
                             Exit Sub
@@ -1076,61 +1070,61 @@ Friend Class frmMain
                     End If
                 Else
                     If objTester.PrbBothChannels = True Then
-                        If objWaferDesc.ProductionOrder = 0 Then
-                            TmpValCoord = DieVect.Y
+                        If objWaferDesc.ProductionOrder = clsWaferDesc.ProdOrder.RowThenCol Then
+                            TargetCoord = DieVect.Y
 
-                            ' TmpValX is the step sign along the production axis: +1, -1, or 0
-                            ' when the target is the current coordinate.
-                            TmpValX = Math.Sign(TmpValCoord - objProber.CurDieVector.Y)
+                            ' StepSign is the step along the production axis: +1, -1, or 0 when
+                            ' the target is the current coordinate.
+                            StepSign = Math.Sign(TargetCoord - objProber.CurDieVector.Y)
 
                             ' The channel comes from the parity of the target coordinate, and the
                             ' pitch sign flips it. With ColPitch > 0, column 3 gives channel 1 and
                             ' column 4 gives channel 0. With ColPitch <= 0, column 3 gives channel
                             ' 0.
                             If objWaferDesc.Blocks(Block).About.ColPitch > 0 Then
-                                TmpValY = TmpValCoord Mod 2
+                                HeadChannel = TargetCoord Mod 2
                             Else
-                                TmpValY = (TmpValCoord + 1) Mod 2
+                                HeadChannel = (TargetCoord + 1) Mod 2
                             End If
-                            ' bMom is True when the move also changes the other axis. In that case
-                            ' PrbChangeSide stays False.
-                            If objProber.CurDieVector.X <> DieVect.X Then bMom = True
+                            ' bOtherAxisMoved is True when the move also changes the other axis.
+                            ' In that case PrbChangeSide stays False.
+                            If objProber.CurDieVector.X <> DieVect.X Then bOtherAxisMoved = True
                         Else
-                            TmpValCoord = DieVect.X
+                            TargetCoord = DieVect.X
 
-                            TmpValX = Math.Sign(TmpValCoord - objProber.CurDieVector.X)
+                            StepSign = Math.Sign(TargetCoord - objProber.CurDieVector.X)
 
                             If objWaferDesc.Blocks(Block).About.RowPitch > 0 Then
-                                TmpValY = TmpValCoord Mod 2
+                                HeadChannel = TargetCoord Mod 2
                             Else
-                                TmpValY = (TmpValCoord + 1) Mod 2
+                                HeadChannel = (TargetCoord + 1) Mod 2
                             End If
-                            If objProber.CurDieVector.Y <> DieVect.Y Then bMom = True
+                            If objProber.CurDieVector.Y <> DieVect.Y Then bOtherAxisMoved = True
                         End If
                         ' VB And binds tighter than Or, so this reads (odd and stepping +1) Or
                         ' (even and stepping -1). Going from column 2 to 3 or from 3 to 2 changes
-                        ' side; going from 3 to 4 or from 4 to 3 does not. A change of row (bMom
-                        ' True) never changes side.
-                        If (TmpValCoord Mod 2 <> 0 And TmpValX = 1) Or _
-                        TmpValCoord Mod 2 = 0 And TmpValX = -1 Then
-                            If bMom = False Then PrbChangeSide = True
+                        ' side; going from 3 to 4 or from 4 to 3 does not. A change of row
+                        ' (bOtherAxisMoved True) never changes side.
+                        If (TargetCoord Mod 2 <> 0 And StepSign = 1) Or _
+                        TargetCoord Mod 2 = 0 And StepSign = -1 Then
+                            If bOtherAxisMoved = False Then PrbChangeSide = True
                         End If
                     Else
                         ' With one channel the head is always ChToProbe, and no side change
                         ' occurs.
-                        TmpValY = objTester.ChToProbe
+                        HeadChannel = objTester.ChToProbe
                     End If
 
-                    'bMom=True if the X or Y positions changes
-                    QST.QuasiParameters.ConnectDevice(0)
+                    'bOtherAxisMoved=True if the X or Y positions changes
+                    QST.QuasiParameters.ConnectDevice(Quasi97.enumDevice.Biaspoint)
 
                     objProber.CurrentBlock = Block
 
                     With objProber
 
-                        ' ConnectDevice(0) comes before the move. ConnectDevice(1) comes only
-                        ' after the part reference, serial and CurrentHead are written for the new
-                        ' die.
+                        ' ConnectDevice(Biaspoint) comes before the move. ConnectDevice(MEDIUM_POWER)
+                        ' comes only after the part reference, serial and CurrentHead are written
+                        ' for the new die.
                         .MoveToSliderXYinBlockDualChan(DieVect, PrbChangeSide)
 
                         .GetXYPositionInBlock(XYPos, Nothing, -1)
@@ -1138,59 +1132,59 @@ Friend Class frmMain
                         ' The index is the same hdSelect column 5 that
                         ' chk1SliderMode_CheckedChanged fills with the channel. Example value:
                         ' "X=1250.5;Y=-300;".
-                        QST.QuasiParameters.PartReference(QST.OptionsParameters.hdSelect(TmpValY, 5)) = "X=" & XYPos.X & ";Y=" & XYPos.Y & ";"
-                        QST.OptionsParameters.hdSelect(TmpValY, 2) = objWaferDesc.GetHeadSN(DieVect, Block)
+                        QST.QuasiParameters.PartReference(QST.OptionsParameters.hdSelect(HeadChannel, 5)) = "X=" & XYPos.X & ";Y=" & XYPos.Y & ";"
+                        QST.OptionsParameters.hdSelect(HeadChannel, 2) = objWaferDesc.GetHeadSN(DieVect, Block)
                         ' RedimDesignators must run before HdSerNumber is written.
                         QST.DesignatorsParameters.RedimDesignators()
                         QST.DesignatorsParameters.HdSerNumber(0, 1) = .waferPartID
 
-                        QST.QuasiParameters.CurrentHead = TmpValY
+                        QST.QuasiParameters.CurrentHead = HeadChannel
 
-                        QST.QuasiParameters.ConnectDevice(1)
+                        QST.QuasiParameters.ConnectDevice(Quasi97.enumDevice.MEDIUM_POWER)
                     End With
                 End If
 
             Else
                 If objTester.PrbBothChannels = True Then
-                    If objWaferDesc.ProductionOrder = 0 Then
-                        TmpValCoord = DieVect.Y
+                    If objWaferDesc.ProductionOrder = clsWaferDesc.ProdOrder.RowThenCol Then
+                        TargetCoord = DieVect.Y
 
-                        TmpValX = Math.Sign(TmpValCoord - objProber.CurDieVector.Y)
+                        StepSign = Math.Sign(TargetCoord - objProber.CurDieVector.Y)
 
                         If objWaferDesc.Blocks(Block).About.ColPitch > 0 Then
-                            TmpValY = TmpValCoord Mod 2
+                            HeadChannel = TargetCoord Mod 2
                         Else
-                            TmpValY = (TmpValCoord + 1) Mod 2
+                            HeadChannel = (TargetCoord + 1) Mod 2
                         End If
-                        If objProber.CurDieVector.X <> DieVect.X Then bMom = True
+                        If objProber.CurDieVector.X <> DieVect.X Then bOtherAxisMoved = True
                     Else
-                        TmpValCoord = DieVect.X
+                        TargetCoord = DieVect.X
 
-                        TmpValX = Math.Sign(TmpValCoord - objProber.CurDieVector.X)
+                        StepSign = Math.Sign(TargetCoord - objProber.CurDieVector.X)
 
                         If objWaferDesc.Blocks(Block).About.RowPitch > 0 Then
-                            TmpValY = TmpValCoord Mod 2
+                            HeadChannel = TargetCoord Mod 2
                         Else
-                            TmpValY = (TmpValCoord + 1) Mod 2
+                            HeadChannel = (TargetCoord + 1) Mod 2
                         End If
-                        If objProber.CurDieVector.Y <> DieVect.Y Then bMom = True
+                        If objProber.CurDieVector.Y <> DieVect.Y Then bOtherAxisMoved = True
                     End If
                     ' Same side-change rule as in the StartInProgress branch: (odd and +1) Or
                     ' (even and -1), and only when the row or column along the other axis is
                     ' unchanged.
-                    If (TmpValCoord Mod 2 <> 0 And TmpValX = 1) Or _
-                    TmpValCoord Mod 2 = 0 And TmpValX = -1 Then
-                        If bMom = False Then PrbChangeSide = True
+                    If (TargetCoord Mod 2 <> 0 And StepSign = 1) Or _
+                    TargetCoord Mod 2 = 0 And StepSign = -1 Then
+                        If bOtherAxisMoved = False Then PrbChangeSide = True
                     End If
                 Else
-                    TmpValY = objTester.ChToProbe
+                    HeadChannel = objTester.ChToProbe
                 End If
 
                 '****************************************************************************************
                 'Move to the next staggered position
                 '****************************************************************************************
 
-                'bMom=True if the X or Y positions changes
+                'bOtherAxisMoved=True if the X or Y positions changes
                 objProber.CurrentBlock = Block
                 ' False means either "already there" or "could not move". The message below covers
                 ' both.
