@@ -493,12 +493,12 @@ Public Class ClsDRAVOFENProberUF300
     End Sub
 
     Public Sub ScanBus(ByRef devs() As String)
-        Dim aal As AddressCollection = GPIBIF.FindListeners
+        Dim listeners As AddressCollection = GPIBIF.FindListeners
         Dim scanres As New List(Of String)
         ' Index 0 is always an empty entry, so bus addresses start at index 1 in devs.
         scanres.Add("")
-        For ii As Integer = 0 To aal.Count - 1
-            scanres.Add(aal.Item(ii).ToString)
+        For ii As Integer = 0 To listeners.Count - 1
+            scanres.Add(listeners.Item(ii).ToString)
         Next
         devs = scanres.ToArray
     End Sub
@@ -544,7 +544,6 @@ Public Class ClsDRAVOFENProberUF300
 
     Function GetProberID() As String
         IBWrite("B" + EOString)
-        Dim rtnstr As String
         Dim tmpstr As String
         tmpstr = Space(18)
         tmpstr = IBRead()
@@ -552,9 +551,7 @@ Public Class ClsDRAVOFENProberUF300
         ' The length of EOString is cut from the end, then the first character is dropped.
         tmpstr = Trim(Left(tmpstr, Len(tmpstr) - Len(EOString)))
 
-        rtnstr = Mid(tmpstr, 2, Len(tmpstr) - 1)
-
-        GetProberID = rtnstr
+        GetProberID = Mid(tmpstr, 2, Len(tmpstr) - 1)
     End Function
     Function GetProberStatus() As String
         GetProberStatus = ""
@@ -602,7 +599,6 @@ Public Class ClsDRAVOFENProberUF300
         'This function gets the infomation on the current die the probe is on
         'The information includes XYcoordinates,binning info,current block and disabled status
         Dim tmpstr As String
-        Dim currCoords As String
 
 
         IBWrite("O" + EOString)
@@ -610,9 +606,7 @@ Public Class ClsDRAVOFENProberUF300
         tmpstr = IBRead()
 
         ' Returns the reply with "O" and EOString stripped, unparsed.
-        currCoords = ProcessStringStripLeftnRight(tmpstr, "O", EOString)
-
-        GetOnWaferInfo = currCoords
+        GetOnWaferInfo = ProcessStringStripLeftnRight(tmpstr, "O", EOString)
     End Function
 
     Public Sub GetXYIndexCoordinates(ByRef xloc As Integer, ByRef yloc As Integer)
@@ -858,7 +852,7 @@ Public Class ClsDRAVOFENProberUF300
         'of the way, loading the wafer and aligning it so that it is ready for testing
         Dim watch As CStopWatchMM = New CStopWatchMM
         Dim rtnval As Boolean
-        Dim Waf2 As String = ""
+        Dim errStr As String = ""
         Dim ErrFlag As Boolean
         Dim wafStat As String = ""
         Dim cstStat As String = ""
@@ -866,7 +860,7 @@ Public Class ClsDRAVOFENProberUF300
         Dim nxt_wafslot As Short
         Dim wafersLeftToTest As Short
         Dim LastWafer As Boolean
-        Dim cstStatAry() As String
+        Dim wafStatParts() As String
         Dim strLogParameters As String = ""
         LoadWafer = False
         Try
@@ -886,11 +880,11 @@ Public Class ClsDRAVOFENProberUF300
                 ' example, "140710" gives 7. A non-numeric field throws into the Catch.
                 wafersLeftToTest = CShort(Mid(cstStat, 3, 2))
                 If GetWaferStatus(wafStat, gfrmMain._sbar_Panel1) Then
-                    cstStatAry = Split(wafStat, ".")
+                    wafStatParts = Split(wafStat, ".")
                     ' ErrFlag marks a wafer already on the chuck: the first character of either of
                     ' the first two '.'-separated status fields is 2. A reply without '.' throws
                     ' here, and the Catch makes LoadWafer return False.
-                    If CDbl(Left(cstStatAry(0), 1)) = 2 Or CDbl(Left(cstStatAry(1), 1)) = 2 Then
+                    If CDbl(Left(wafStatParts(0), 1)) = 2 Or CDbl(Left(wafStatParts(1), 1)) = 2 Then
                         ErrFlag = True
                     Else
                         ErrFlag = False
@@ -937,7 +931,7 @@ Public Class ClsDRAVOFENProberUF300
                             End If
                         Case 0      'Time out
                             rtnval = False
-                            Waf2 = "Load Wafer Timed Out"
+                            errStr = "Load Wafer Timed Out"
                             If BlnLogErrors = True Then
                                 strLogParameters = strLogParameters & "Load Wafer Timed Out;"
                             End If
@@ -966,23 +960,23 @@ Public Class ClsDRAVOFENProberUF300
                 End If
 
 
-                If CheckForProberError(Waf2) = True Or Waf2 <> "" Then
+                If CheckForProberError(errStr) = True Or errStr <> "" Then
                     If BlnLogErrors = True Then
-                        strLogParameters = strLogParameters & "ErrorString=" & Waf2 & ";"
+                        strLogParameters = strLogParameters & "ErrorString=" & errStr & ";"
                     End If
                     ' A message containing "Information" never fails the load. The three progress
                     ' messages listed are also tolerated. They must match GetProberError's output
                     ' exactly, including the form that begins ": Code:=" when the type letter is
                     ' one it does not recognise.
-                    If InStr(Waf2, "Information") = 0 Then
-                        If Waf2 <> ": Code:= 0413: ErrMsg:= WAFER LOADING....." And Waf2 <> ": Code:= 1400: ErrMsg:= PROBING....." And _
-                        Waf2 <> ": Code:= 1837: ErrMsg:= WAFER sensing....." And _
-                        Waf2 <> "Information: Code:= 0413: ErrMsg:= WAFER LOADING....." And _
-                        Waf2 <> "Information: Code:= 1400: ErrMsg:= PROBING....." And _
-                        Waf2 <> "Information: Code:= 1837: ErrMsg:= WAFER sensing....." Then
+                    If InStr(errStr, "Information") = 0 Then
+                        If errStr <> ": Code:= 0413: ErrMsg:= WAFER LOADING....." And errStr <> ": Code:= 1400: ErrMsg:= PROBING....." And _
+                        errStr <> ": Code:= 1837: ErrMsg:= WAFER sensing....." And _
+                        errStr <> "Information: Code:= 0413: ErrMsg:= WAFER LOADING....." And _
+                        errStr <> "Information: Code:= 1400: ErrMsg:= PROBING....." And _
+                        errStr <> "Information: Code:= 1837: ErrMsg:= WAFER sensing....." Then
                             rtnval = False
-                            ErrorStringList = Waf2
-                            If sbar IsNot Nothing Then sbar.Text = "Load wafer failed -" & Waf2
+                            ErrorStringList = errStr
+                            If sbar IsNot Nothing Then sbar.Text = "Load wafer failed -" & errStr
                             If BlnLogErrors = True Then
                                 strLogParameters = strLogParameters & "Load Wafer Failed Due to Prober Errorstring Error;"
                             End If
@@ -996,18 +990,18 @@ Public Class ClsDRAVOFENProberUF300
                         ' With BlnLogErrors on, these GetProberError calls add "E" and "e" queries
                         ' between polls and overwrite ErrorStringList. Logging therefore changes
                         ' the bus traffic while loading.
-                        Waf2 = GetProberError(True, True)
-                        strLogParameters = strLogParameters & "Error Before Allignment=" & Waf2 & ";"
+                        errStr = GetProberError(True, True)
+                        strLogParameters = strLogParameters & "Error Before Allignment=" & errStr & ";"
                     End If
                     If stb <> 0 Then
                         ' If a byte is already pending, ten more polls take queued bytes off
                         ' before the alignment wait starts.
-                        For ikkk As Short = 1 To 10
+                        For pollNum As Short = 1 To 10
                             stb = GpibDevice.SerialPoll
                             If BlnLogErrors = True Then
-                                strLogParameters = strLogParameters & CStr(ikkk) & ": ResByte During Allignment=" & CStr(stb) & ";"
-                                Waf2 = GetProberError(True, True)
-                                strLogParameters = strLogParameters & CStr(ikkk) & ": Error During Allignment=" & Waf2 & ";"
+                                strLogParameters = strLogParameters & CStr(pollNum) & ": ResByte During Allignment=" & CStr(stb) & ";"
+                                errStr = GetProberError(True, True)
+                                strLogParameters = strLogParameters & CStr(pollNum) & ": Error During Allignment=" & errStr & ";"
                             End If
                         Next
                     End If
@@ -1032,8 +1026,8 @@ Public Class ClsDRAVOFENProberUF300
                         strLogParameters = strLogParameters & "SRQs During Wafer Allignment= " & wafStat & ";"
                     End If
                     If BlnLogErrors = True Then
-                        Waf2 = GetProberError(True, True)
-                        strLogParameters = strLogParameters & ": Error Before WaferIDReaddelay=" & Waf2 & ";"
+                        errStr = GetProberError(True, True)
+                        strLogParameters = strLogParameters & ": Error Before WaferIDReaddelay=" & errStr & ";"
                     End If
                     ' When TestAllBlocks is 2, a fixed ReadWaferIDTimeout wait (25 s) follows
                     ' alignment, with a countdown on the status bar.
@@ -1049,8 +1043,8 @@ Public Class ClsDRAVOFENProberUF300
 
                     If BlnLogErrors = True Then
                         strLogParameters = strLogParameters & ": ReadWaferIDTimeout ElapsedTime = " & CStr(watch.ElapsedTimems) & ";"
-                        Waf2 = GetProberError(True, True)
-                        strLogParameters = strLogParameters & ": Error after WaferIDReaddelay=" & Waf2 & ";"
+                        errStr = GetProberError(True, True)
+                        strLogParameters = strLogParameters & ": Error after WaferIDReaddelay=" & errStr & ";"
                     End If
                     If stb = Asc("Q") Then
                         stb = GpibDevice.SerialPoll
@@ -1077,8 +1071,8 @@ Public Class ClsDRAVOFENProberUF300
                                 strLogParameters = strLogParameters & "Load Successfull-Feducial set = " & CStr(stb) & ";"
                             End If
                         Else
-                            Waf2 = GetProberError(True, True)
-                            If sbar IsNot Nothing Then sbar.Text = "Load wafer failed -" & Waf2
+                            errStr = GetProberError(True, True)
+                            If sbar IsNot Nothing Then sbar.Text = "Load wafer failed -" & errStr
 
                             rtnval = False
                             If BlnLogErrors = True Then
@@ -1087,8 +1081,8 @@ Public Class ClsDRAVOFENProberUF300
                         End If
                     Else
                         rtnval = False
-                        Waf2 = "Load Wafer Timed Out: Load Unsucessful"
-                        If sbar IsNot Nothing Then sbar.Text = "Load wafer failed -" & Waf2
+                        errStr = "Load Wafer Timed Out: Load Unsucessful"
+                        If sbar IsNot Nothing Then sbar.Text = "Load wafer failed -" & errStr
                         If BlnLogErrors = True Then
                             strLogParameters = strLogParameters & "Load Un-Successfull-Feducial Not set-Time out = " & CStr(stb) & ";"
                         End If
@@ -1314,13 +1308,13 @@ Public Class ClsDRAVOFENProberUF300
         wtmpstr = ProcessStringStripLeftnRight(reststr, "Q", EOString)
         If wtmpstr <> "" Then
             stdxyloc = Split(wtmpstr, "X")
-            xloc = CInt(Mid(stdxyloc(0), 2, Len(stdxyloc(0)) - 1))
-            yloc = CInt(stdxyloc(1))
-            ' In this method xloc receives the Y index (the text before "X") and yloc receives the
-            ' X index. So relxloc = start X − current X and relyloc = start Y − current Y. For
-            ' example, start X 5, Y 3 from current X 2, Y 7 sends "SY-004X+003".
-            relxloc = CShort(retx - yloc)
-            relyloc = CShort(rety - xloc)
+            yloc = CInt(Mid(stdxyloc(0), 2, Len(stdxyloc(0)) - 1))
+            xloc = CInt(stdxyloc(1))
+            ' The Y index comes before "X" in the reply. relxloc = start X − current X and relyloc
+            ' = start Y − current Y. For example, start X 5, Y 3 from current X 2, Y 7 sends
+            ' "SY-004X+003".
+            relxloc = CShort(retx - xloc)
+            relyloc = CShort(rety - yloc)
             retval = True
         Else
             retval = False
@@ -1372,11 +1366,11 @@ Public Class ClsDRAVOFENProberUF300
         Dim retval As Boolean
         Dim stb As Integer                           'Status byte.
         Dim holder As Short                          'Used to avoid an endless loop
-        Dim absYX As Single                  ' Absolute Y-X Position for Tilt
-        Dim RxAY, rxAX As Single
+        Dim startX, startY As Single                 ' "R" position before the search, for the tilt
+        Dim deltaX, deltaY As Single
         Dim SamplePadsmovedX As Short                     'Number of sample pads moved along X
         Dim SamplePadsmovedY As Short                     'Number of sample pads moved along Y
-        Dim offx, offy As Single
+        Dim endX, endY As Single
         Dim GotFeducialOnX As Boolean
         Dim GotFeducialOnY As Boolean
 
@@ -1423,12 +1417,12 @@ Public Class ClsDRAVOFENProberUF300
             stdxyloc = Split(wtmpstr, "X")
             yloc1 = CShort(Mid(stdxyloc(0), 2, Len(stdxyloc(0)) - 1))
             xloc1 = CShort(stdxyloc(1))
-            relxloc = CShort(refDieX - xloc1)
-            relyloc = CShort(refDieY - yloc1)
+            relxloc = refDieX - xloc1
+            relyloc = refDieY - yloc1
             ' The first difference is counted here, before it is sent, so the running sum covers
             ' every step command the loop sends.
-            SamplePadsmovedX = CShort(SamplePadsmovedX + relxloc)
-            SamplePadsmovedY = CShort(SamplePadsmovedY + relyloc)
+            SamplePadsmovedX = SamplePadsmovedX + relxloc
+            SamplePadsmovedY = SamplePadsmovedY + relyloc
             retval = True
         Else
             retval = False
@@ -1485,15 +1479,15 @@ Public Class ClsDRAVOFENProberUF300
                 End If
 
                 If GotFeducialOnX = False Then
-                    relxloc = CShort(refDieX - xloc1)
-                    SamplePadsmovedX = CShort(SamplePadsmovedX + relxloc)
+                    relxloc = refDieX - xloc1
+                    SamplePadsmovedX = SamplePadsmovedX + relxloc
                 Else
                     relxloc = 0
                 End If
 
                 If GotFeducialOnY = False Then
-                    relyloc = CShort(refDieY - yloc1)
-                    SamplePadsmovedY = CShort(SamplePadsmovedY + relyloc)
+                    relyloc = refDieY - yloc1
+                    SamplePadsmovedY = SamplePadsmovedY + relyloc
                 Else
                     relyloc = 0
                 End If
@@ -1558,12 +1552,12 @@ Public Class ClsDRAVOFENProberUF300
 
             If rtnstr <> "" And wtmpstr <> "" Then
                 stdxyloc = Split(rtnstr, "X")
-                rxAX = CSng(Mid(stdxyloc(0), 2, Len(stdxyloc(0)) - 1))
-                absYX = CSng(stdxyloc(1))
+                startY = CSng(Mid(stdxyloc(0), 2, Len(stdxyloc(0)) - 1))
+                startX = CSng(stdxyloc(1))
 
                 stdxyloc = Split(wtmpstr, "X")
-                offy = CSng(Mid(stdxyloc(0), 2, Len(stdxyloc(0)) - 1))
-                offx = CSng(stdxyloc(1))
+                endY = CSng(Mid(stdxyloc(0), 2, Len(stdxyloc(0)) - 1))
+                endX = CSng(stdxyloc(1))
 
                 retval = True
             Else
@@ -1572,12 +1566,11 @@ Public Class ClsDRAVOFENProberUF300
 
             ' rtnstr is the "R" reading taken before the search and wtmpstr the one taken after
             ' the move back. Any difference left over is removed with one "AY" move, divided by 10
-            ' like every other "R" value. rxAX first holds the old Y reading and is then reused
-            ' for the X delta, so RxAY has to be computed first.
-            If rxAX - offy <> 0 Or absYX - offx <> 0 Then
-                RxAY = (offy - rxAX) / 10
-                rxAX = (offx - absYX) / 10
-                IBWrite("AY" & RxAY.ToString("+000000;-000000") & "X" & rxAX.ToString("+000000;-000000") & EOString)
+            ' like every other "R" value.
+            If startY - endY <> 0 Or startX - endX <> 0 Then
+                deltaY = (endY - startY) / 10
+                deltaX = (endX - startX) / 10
+                IBWrite("AY" & deltaY.ToString("+000000;-000000") & "X" & deltaX.ToString("+000000;-000000") & EOString)
                 GpibDevice.Wait(GpibStatusFlags.Timeout Or GpibStatusFlags.DeviceServiceRequest)
                 stb = GpibDevice.SerialPoll()
 
@@ -1814,7 +1807,6 @@ Public Class ClsDRAVOFENProberUF300
         Dim suberrstr As String = ""
         Dim SysTyp As String = ""
         Dim tmpstr As String = ""
-        Dim str As String
         Dim stb As Integer
 
         GetProberError = ""
@@ -1827,16 +1819,14 @@ Public Class ClsDRAVOFENProberUF300
                 respstr = Space(80)
                 IBWrite("E" + EOString)
                 respstr = IBRead()
-                str = "E"
-                respstr = ProcessStringStripLeftnRight(respstr, str, EOString)
+                respstr = ProcessStringStripLeftnRight(respstr, "E", EOString)
             End If
 
             If IsNothing(GetErrorString) = False And GetErrorString = True Then
                 rtnstr = Space(80)
                 IBWrite("e" & EOString)
                 rtnstr = IBRead()
-                str = "e"
-                rtnstr = ProcessStringStripLeftnRight(rtnstr, str, EOString)
+                rtnstr = ProcessStringStripLeftnRight(rtnstr, "e", EOString)
             End If
 
             If IsNothing(ClearErrorCode) = False And ClearErrorCode = True Then
@@ -2171,11 +2161,10 @@ Public Class ClsDRAVOFENProberUF300
         Dim rowsInBlk As Short
         Dim colsInBlk As Short
         Dim watch As CStopWatchMM = New CStopWatchMM
-        Dim blkwrc As clsWaferDesc = objWaferDesc
 
         'overwrite the row and column definitions
-        rowsInBlk = blkwrc.Blocks(CurrentBlock).About.Rows
-        colsInBlk = blkwrc.Blocks(CurrentBlock).About.Columns
+        rowsInBlk = objWaferDesc.Blocks(CurrentBlock).About.Rows
+        colsInBlk = objWaferDesc.Blocks(CurrentBlock).About.Columns
 
         ' trow and tcol are ByRef, so the caller's values are clamped to the block too. For
         ' example, row 12 in a 10-row block becomes 9.
@@ -2214,12 +2203,11 @@ Public Class ClsDRAVOFENProberUF300
         Dim rowsInBlk As Short
         Dim colsInBlk As Short
         Dim watch As CStopWatchMM = New CStopWatchMM
-        Dim blkwrc As clsWaferDesc = objWaferDesc
         Dim ret As Boolean = True
 
         'overwrite the row and column definitions
-        rowsInBlk = blkwrc.Blocks(CurrentBlock).About.Rows
-        colsInBlk = blkwrc.Blocks(CurrentBlock).About.Columns
+        rowsInBlk = objWaferDesc.Blocks(CurrentBlock).About.Rows
+        colsInBlk = objWaferDesc.Blocks(CurrentBlock).About.Columns
 
         If dieVect.X < 0 Then dieVect.X = 0
         If dieVect.Y < 0 Then dieVect.Y = 0
@@ -2297,7 +2285,7 @@ Public Class ClsDRAVOFENProberUF300
         If Block < 0 Then Block = CurrentBlock
         If IsNothing(DieVect) Then dv = CurDieVector Else dv = DieVect.Value
 
-        If objWaferDesc.ProductionOrder = 0 Then ' snaky
+        If objWaferDesc.ProductionOrder = clsWaferDesc.ProdOrder.RowThenCol Then ' snaky
             ' In snaky order, die (3, 5) is looked up as (3, 4), and (2, 5) is unchanged. Mod
             ' keeps the sign, so a negative index is never shifted.
             If dv.X Mod 2 = 1 Then dv.Y = dv.Y - 1
@@ -2575,11 +2563,11 @@ Public Class ClsDRAVOFENProberUF300
         Return rtnval
     End Function
 
-    Public Sub AutoLogChange(Optional ByRef reset_Renamed As Boolean = False)
+    Public Sub AutoLogChange(Optional ByRef reset As Boolean = False)
         Dim logOptions As Integer
         Dim logSuffix As String = ""
 
-        If Not reset_Renamed Then
+        If Not reset Then
             logOptions = objTester.AutoLogChange
             Dim logName As String
             Dim logBase As String
@@ -2588,18 +2576,18 @@ Public Class ClsDRAVOFENProberUF300
             ' And binds tighter than Or, so each option bit pairs with its own comparison. The
             ' bits are 1 wafer ID, 2 block type name, 4 block, 8 row and 16 column. A new log
             ' opens when any selected item has changed.
-            If (logOptions And 1) <> 0 And waferPartID <> AutoLogWafID Or _
-               (logOptions And 2) <> 0 And objWaferDesc.Blocks(CurrentBlock).About.StrName <> AutoLogBlckType Or _
-               (logOptions And 4) <> 0 And CurrentBlock <> AutoLogBlock Or _
-               (logOptions And 8) <> 0 And CurDieVector.X <> AutoLogRow Or _
-               (logOptions And 16) <> 0 And CurDieVector.Y <> AutoLogColumn Then
-                If (logOptions And 1) <> 0 Then logSuffix = logSuffix & "." & waferPartID
-                If (logOptions And 2) <> 0 Then logSuffix = logSuffix & "." & objWaferDesc.Blocks(CurrentBlock).About.StrName
-                If (logOptions And 4) <> 0 Then logSuffix = logSuffix & "." & objWaferDesc.Blocks(CurrentBlock).BlockName()
-                If (logOptions And 8) <> 0 Then logSuffix = logSuffix & "." & CStr(CurDieVector.X)
+            If (logOptions And clsTester.AutoLogE.everywafer) <> 0 And waferPartID <> AutoLogWafID Or _
+               (logOptions And clsTester.AutoLogE.everyblocktype) <> 0 And objWaferDesc.Blocks(CurrentBlock).About.StrName <> AutoLogBlckType Or _
+               (logOptions And clsTester.AutoLogE.everyblock) <> 0 And CurrentBlock <> AutoLogBlock Or _
+               (logOptions And clsTester.AutoLogE.everyrow) <> 0 And CurDieVector.X <> AutoLogRow Or _
+               (logOptions And clsTester.AutoLogE.everycol) <> 0 And CurDieVector.Y <> AutoLogColumn Then
+                If (logOptions And clsTester.AutoLogE.everywafer) <> 0 Then logSuffix = logSuffix & "." & waferPartID
+                If (logOptions And clsTester.AutoLogE.everyblocktype) <> 0 Then logSuffix = logSuffix & "." & objWaferDesc.Blocks(CurrentBlock).About.StrName
+                If (logOptions And clsTester.AutoLogE.everyblock) <> 0 Then logSuffix = logSuffix & "." & objWaferDesc.Blocks(CurrentBlock).BlockName()
+                If (logOptions And clsTester.AutoLogE.everyrow) <> 0 Then logSuffix = logSuffix & "." & CStr(CurDieVector.X)
                 ' Every selected item is appended, not just the ones that changed. For example,
                 ' options 9 with wafer ID "W01" and row 4 give the suffix ".W01.4".
-                If (logOptions And 16) <> 0 Then logSuffix = logSuffix & "." & CStr(CurDieVector.Y)
+                If (logOptions And clsTester.AutoLogE.everycol) <> 0 Then logSuffix = logSuffix & "." & CStr(CurDieVector.Y)
 
                 logName = QST.OptionsParameters.LogFileName
                 logDir = ParseLast(logName, "\")
@@ -2659,10 +2647,10 @@ Public Class ClsDRAVOFENProberUF300
             ReDim partIDs(hdSel.Upperbound(1))
             headCnt = 0
             ii = 0
-            ' ProductionOrder 0 assigns heads to the columns of one row. Any other order assigns
+            ' RowThenCol assigns heads to the columns of one row. Any other order assigns
             ' them to the rows of one column. Throughout this class CurDieVector.X is the row and
             ' CurDieVector.Y the column.
-            If objWaferDesc.ProductionOrder = 0 Then
+            If objWaferDesc.ProductionOrder = clsWaferDesc.ProdOrder.RowThenCol Then
                 If rown < 0 Then rown = CShort(CurDieVector.X)
                 lastIdx = objWaferDesc.Blocks(blockn).About.Columns - 1
                 Do While ii <= hdSel.Upperbound(1)
