@@ -18,7 +18,7 @@ Friend Class frmProbeCardAlign
 	Dim mvarAbortSoak As Boolean = False
 	
     Private Sub cmdGetResistance_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdGetResistance.Click
-        cmdRead_Click()
+        ReadResistances()
     End Sub
 	
     Private Sub CmdMoveX_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _CmdMoveX_0.Click, _CmdMoveX_1.Click
@@ -135,7 +135,7 @@ Friend Class frmProbeCardAlign
 
     End Sub
 	
-    Private Sub cmbUPDown_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbUPDown.SelectedIndexChanged
+    Private Sub cmbUPDown_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbUPDown.SelectedIndexChanged
         Try
             If FrontEndBoard Is Nothing Then Exit Sub
             ' Index 0 ("none") leaves the board as it is. 2PT changes only MuxAddr, so SliderType
@@ -202,7 +202,7 @@ Friend Class frmProbeCardAlign
 
     End Sub
 	
-    Private Sub cmdRead_Click()
+    Private Sub ReadResistances()
         Dim fRes1, fRes2 As Single
 
         Try
@@ -296,7 +296,6 @@ Friend Class frmProbeCardAlign
 
         Dim sbuf As String
         Dim SBufSub() As String
-        Dim strH, strTemp As String
 
         Try
             'GetPosition
@@ -304,13 +303,11 @@ Friend Class frmProbeCardAlign
             ' The position reply is split at "X". The first part without its first character is Y and
             ' the second part is X, each divided by 10, so 1000 becomes 100.
             sbuf = IBRead(-1, False)
-            strTemp = "R"
-            sbuf = ProcessStringStripLeftnRight(sbuf, strTemp, objProber.EOString)
+            sbuf = ProcessStringStripLeftnRight(sbuf, "R", objProber.EOString)
             If sbuf <> "" Then
                 SBufSub = Split(sbuf, "X")
                 'Get X
-                strH = Mid(SBufSub(0), 2, Len(SBufSub(0)) - 1)
-                fGotoY = CSng(strH) / 10
+                fGotoY = CSng(Mid(SBufSub(0), 2, Len(SBufSub(0)) - 1)) / 10
                 fGotoX = CSng(SBufSub(1)) / 10
                 'move
                 iYMove = fGotoY - CDbl(TxtGotoY.Text)

@@ -34,7 +34,7 @@ Public Class clsBlock
     ''' </summary>
     Public Sub DieXYPosition(ByVal DieVector As Point, ByRef pt As PointF)
         Dim ParentPt As PointF
-        Dim RNum As Integer = 0
+        Dim RowDirection As Integer = 0
 
         If ParentBlock IsNot Nothing Then
             ParentBlock.DieXYPosition(BlockPt, ParentPt)
@@ -78,36 +78,36 @@ Public Class clsBlock
                     endlocs = Split(objTester.BarSetupParams(objProber.CurrentBlock).EndDieLocation, ";")
                     ' Split gives one empty entry for an empty or unset location.
                     If centerlocs(0) = "" Or endlocs(0) = "" Then
-                        RNum = -1
+                        RowDirection = -1
                     Else
-                        ' RNum sets which way the rows run along the arc. When the centre die is
-                        ' within 500 of the first die in X, the arc centre angle decides: angles
-                        ' below pi/2 or above 1.5 pi give +1. CSng throws on a non-numeric first
-                        ' field.
+                        ' RowDirection sets which way the rows run along the arc. When the centre
+                        ' die is within 500 of the first die in X, the arc centre angle decides:
+                        ' angles below pi/2 or above 1.5 pi give +1. CSng throws on a non-numeric
+                        ' first field.
                         If Math.Abs(CSng(centerlocs(0)) - objTester.BarSetupParams(objProber.CurrentBlock).FirstLocX) <= 500 Then
                             If ArcCenterAngle < (Math.PI / 2) Or ArcCenterAngle > (1.5 * Math.PI) Then
-                                RNum = 1
+                                RowDirection = 1
                             Else
-                                RNum = -1
+                                RowDirection = -1
                             End If
                         Else
                             If CSng(centerlocs(0)) - objTester.BarSetupParams(objProber.CurrentBlock).FirstLocX <= 0 Then
-                                RNum = -1
+                                RowDirection = -1
                             Else
-                                RNum = 1
+                                RowDirection = 1
                             End If
                         End If
                     End If
 
                     'calculate part angle
-                    objProber.PartAngle = CSng(ArcCenterAngle + (RNum * -1 * angularpitch * DieVector.X)) * 180 / Math.PI
+                    objProber.PartAngle = CSng(ArcCenterAngle + (RowDirection * -1 * angularpitch * DieVector.X)) * 180 / Math.PI
                     objProber.PartRadius = radius
 
                     ' x = xo + P(COS(A-Ap)-COS(A))
                     ' y = yo - P(SIN(A-Ap)-SIN(A))
 
-                    pt.X = ProbeStepXDirection * (About.ColRefOffset - About.ColPitch * About.ColRef + radius * CSng(Math.Cos(ArcCenterAngle - (RNum * DieVector.X * angularpitch)) - Math.Cos(ArcCenterAngle)) - ParentPt.X)
-                    pt.Y = ProbeStepYDirection * (About.RowRefOffset - About.RowPitch * About.RowRef - radius * CSng(Math.Sin(ArcCenterAngle - (RNum * DieVector.X * angularpitch)) - Math.Sin(ArcCenterAngle)) - ParentPt.Y)
+                    pt.X = ProbeStepXDirection * (About.ColRefOffset - About.ColPitch * About.ColRef + radius * CSng(Math.Cos(ArcCenterAngle - (RowDirection * DieVector.X * angularpitch)) - Math.Cos(ArcCenterAngle)) - ParentPt.X)
+                    pt.Y = ProbeStepYDirection * (About.RowRefOffset - About.RowPitch * About.RowRef - radius * CSng(Math.Sin(ArcCenterAngle - (RowDirection * DieVector.X * angularpitch)) - Math.Sin(ArcCenterAngle)) - ParentPt.Y)
                 End If
             Else
                 ' For ColRefOffset 100, ColPitch 50, ColRef 2 and column 5 with no parent: 100 -

@@ -109,10 +109,8 @@ Module modGPIB
 		' The position in this table equals the error code, so the blank entries keep the later
 		' codes aligned. Codes above 20 fall outside the table.
 		Dim geErr() As String = {"EDVR", "ECIC", "ENOL", "EADR", "EARG", "ESAC", "EABO", "ENEB", "EDMA", "", "EOIP", "ECAP", "EFSO", "", "EBUS", "ESTB", "ESRQ", "", "", "", "ETAB"}
-		Dim MsgCmplt As String
 
-		MsgCmplt = Msg & vbCr & "ibsta = &H" & CInt(GpibDevice.LastStatus).ToString("X") & vbCr & "iberr = " & CStr(CInt(LastGPIBError)) & " <" & geErr(LastGPIBError) & ">"
-		gUserMSGBox(MsgCmplt, MsgBoxStyle.Critical, "Error")
+		gUserMSGBox(Msg & vbCr & "ibsta = &H" & CInt(GpibDevice.LastStatus).ToString("X") & vbCr & "iberr = " & CStr(CInt(LastGPIBError)) & " <" & geErr(LastGPIBError) & ">", MsgBoxStyle.Critical, "Error")
 
 		' The device is disposed after the message, so no further I/O should go through it.
 		GpibDevice.Dispose()
