@@ -83,7 +83,7 @@ Friend Class frmWaferSliderMap
     End Sub
 
 	Private Sub cmbBlockList_ClickEvent(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbBlockList.SelectedIndexChanged
-		Dim iCol, screenrow As Short
+		Dim iCol, screenCol As Short
         Dim Srow As String = ""
         Dim Scol As String = ""
         Try
@@ -125,9 +125,9 @@ Friend Class frmWaferSliderMap
                 Next
                 ' Columns past this block's width stay hidden.
                 iCol = CShort(.About.Columns + 1)
-                For screenrow = iCol To CShort(grdDieMap.Columns.Count - 1)
-                    grdDieMap.Columns(screenrow).Visible = False
-                Next screenrow
+                For screenCol = iCol To CShort(grdDieMap.Columns.Count - 1)
+                    grdDieMap.Columns(screenCol).Visible = False
+                Next screenCol
             End With
             ToolTip1.SetToolTip(cmbBlockList, CStr(cmbBlockList.Items.Item(cmbBlockList.SelectedIndex)))
             RefreshTotalSelected()
@@ -170,8 +170,8 @@ Friend Class frmWaferSliderMap
     ''' column 0 goes to table column 4 and die column 3 to column 1.
     ''' </summary>
     Private Sub CopyToDieMapXAR(ByRef Index As Short)
-        Dim CurIndex, dc, coloffset, redcIndex, rowOffset, Testout, ARColindex As Short
-        Dim strDie As String = ""
+        Dim CurIndex, dc, coloffset, tableRow, rowOffset, Testout, ARColindex As Short
+        Dim strRow As String = ""
         With objWaferDesc.Blocks(Index)
             ' The extra column is for the row label, so the table ends with Columns + 1 columns.
             xReDim(DieMapXAR, CShort(.About.Rows - 1), CShort(.About.Columns - 1 + 1))
@@ -189,13 +189,13 @@ Friend Class frmWaferSliderMap
             ' outcome k - 1. In outcome mode disabled dies show blank.
             Testout = CShort(cmbTestOutcome.SelectedIndex - 1)
             If rowOffset > 0 Then
-                redcIndex = 0
+                tableRow = 0
             Else
-                redcIndex = CShort(.About.Rows - 1)
+                tableRow = CShort(.About.Rows - 1)
             End If
             For CurIndex = 0 To .About.Rows - 1
-                objWaferDesc.GetUserFromRealSTR(strDie, "0", New Point(CurIndex, CurIndex), .BlockName)
-                DieMapXAR.Rows(redcIndex)(0) = strDie
+                objWaferDesc.GetUserFromRealSTR(strRow, "0", New Point(CurIndex, CurIndex), .BlockName)
+                DieMapXAR.Rows(tableRow)(0) = strRow
                 If coloffset > 0 Then
                     ARColindex = 1S
                 Else
@@ -204,17 +204,17 @@ Friend Class frmWaferSliderMap
                 For dc = 0 To CShort(.About.Columns - 1)
                     Dim theDieIndex = New Point(CurIndex, dc)
                     If Testout < 0 Then
-                        DieMapXAR.Rows(redcIndex)(ARColindex) = .DieON(theDieIndex)
+                        DieMapXAR.Rows(tableRow)(ARColindex) = .DieON(theDieIndex)
                     Else
                         If .DieON(theDieIndex) = True Then
-                            DieMapXAR.Rows(redcIndex)(ARColindex) = .TestOutcome(theDieIndex)
+                            DieMapXAR.Rows(tableRow)(ARColindex) = .TestOutcome(theDieIndex)
                         Else
-                            DieMapXAR.Rows(redcIndex)(ARColindex) = ""
+                            DieMapXAR.Rows(tableRow)(ARColindex) = ""
                         End If
                     End If
-                    ARColindex = CShort(ARColindex + coloffset)
+                    ARColindex = ARColindex + coloffset
                 Next dc
-                redcIndex = CShort(redcIndex + rowOffset)
+                tableRow = tableRow + rowOffset
             Next CurIndex
         End With
     End Sub
@@ -223,7 +223,7 @@ Friend Class frmWaferSliderMap
     ''' mode only enabled dies are written, so their cells must hold whole numbers.
     ''' </summary>
     Private Sub CopyToBlock(ByRef Index As Short)
-        Dim CurIndex, dc, redcIndex, rowOffset, Testout, ARColindex As Short
+        Dim CurIndex, dc, tableRow, rowOffset, Testout, ARColindex As Short
         With objWaferDesc.Blocks(Index)
             ' Resizing to this block first means a map loaded from another block is cut or padded
             ' to this block's rows and columns.
@@ -241,9 +241,9 @@ Friend Class frmWaferSliderMap
             End If
             Testout = CShort(cmbTestOutcome.SelectedIndex - 1)
             If rowOffset > 0 Then
-                redcIndex = 0
+                tableRow = 0
             Else
-                redcIndex = CShort(.About.Rows - 1)
+                tableRow = CShort(.About.Rows - 1)
             End If
             For CurIndex = 0 To .About.Rows - 1
                 If ColOffset > 0 Then
@@ -253,16 +253,16 @@ Friend Class frmWaferSliderMap
                 End If
                 For dc = 0 To CShort(.About.Columns - 1)
                     Dim theDieIndex = New Point(CurIndex, dc)
-                    If IsDBNull(DieMapXAR.Rows(redcIndex)(ARColindex)) Then
+                    If IsDBNull(DieMapXAR.Rows(tableRow)(ARColindex)) Then
                         ' A cell that xReDim added (a map pasted from a smaller block) leaves the die as it is.
                     ElseIf Testout < 0 Then
-                        .DieON(theDieIndex) = CBool(DieMapXAR.Rows(redcIndex)(ARColindex))
+                        .DieON(theDieIndex) = CBool(DieMapXAR.Rows(tableRow)(ARColindex))
                     ElseIf .DieON(theDieIndex) Then
-                        .TestOutcome(theDieIndex) = CShort(DieMapXAR.Rows(redcIndex)(ARColindex))
+                        .TestOutcome(theDieIndex) = CShort(DieMapXAR.Rows(tableRow)(ARColindex))
                     End If
-                    ARColindex = CShort(ARColindex + ColOffset)
+                    ARColindex = ARColindex + ColOffset
                 Next dc
-                redcIndex = CShort(redcIndex + rowOffset)
+                tableRow = tableRow + rowOffset
             Next CurIndex
         End With
         RefreshTotalSelected()
@@ -272,7 +272,7 @@ Friend Class frmWaferSliderMap
 		Dim mytype As Type
         Dim newValue As Type
 		Try
-            mytype = CType(DieMapXAR.Columns(1).DataType, Type)
+            mytype = DieMapXAR.Columns(1).DataType
             If cmbTestOutcome.SelectedIndex <= 0 Then
                 newValue = GetType(Boolean)
             Else
@@ -313,15 +313,15 @@ Friend Class frmWaferSliderMap
     Private Sub cmdChild_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdChild.Click
         Dim Blockindex, BlockNum As Short
         Dim CurBlkRow, CurBlkCol As Short
-        Dim strDie As String
+        Dim strRow As String
         Dim strCol As String
         With objWaferDesc
             BlockNum = PrevIndex
             CurBlkRow = CShort(grdDieMap.CurrentCell.RowIndex)
             CurBlkCol = CShort(grdDieMap.CurrentCell.ColumnIndex)
-            strDie = DieMapXAR.Rows(CurBlkRow)(0).ToString
+            strRow = DieMapXAR.Rows(CurBlkRow)(0).ToString
             strCol = grdDieMap.Columns(CurBlkCol).HeaderText
-            objWaferDesc.GetRealFromUserSTR(strDie, strCol, CurBlkRow, CurBlkCol, .Blocks(BlockNum).BlockName)
+            objWaferDesc.GetRealFromUserSTR(strRow, strCol, CurBlkRow, CurBlkCol, .Blocks(BlockNum).BlockName)
             For Blockindex = 0 To CShort(.Blocks.Length - 1)
                 If .Blocks(Blockindex).ParentBlock Is .Blocks(BlockNum) AndAlso .Blocks(Blockindex).BlockPt.X = CurBlkRow And .Blocks(Blockindex).BlockPt.Y = CurBlkCol Then Exit For
             Next Blockindex
@@ -348,11 +348,11 @@ Friend Class frmWaferSliderMap
             With objWaferDesc.Blocks(CrossRefAr(cmbBlockList.SelectedIndex))
                 For row = 0 To CShort(.About.Rows - 1)
                     For col = 0 To CShort(.About.Columns - 1)
-                        Dim RCDex = New Point(row, col)
+                        Dim theDieIndex = New Point(row, col)
                         If cmbTestOutcome.SelectedIndex <= 0 Then
-                            .DieON(RCDex) = False
+                            .DieON(theDieIndex) = False
                         Else
-                            .TestOutcome(RCDex) = 2
+                            .TestOutcome(theDieIndex) = 2
                         End If
                     Next col
                 Next row
@@ -375,35 +375,35 @@ Friend Class frmWaferSliderMap
     ''' </summary>
     Private Sub cmdGotoParent_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdGotoParent.Click
         Dim Blockindex, Blockindex2, BlockNum, ParentNum As Short
-        Dim strDie As String = ""
+        Dim strRow As String = ""
         Dim strCol As String = ""
         With objWaferDesc
             BlockNum = PrevIndex
             For Blockindex = 0 To CShort(.Blocks.Length - 1)
                 If .Blocks(Blockindex) Is .Blocks(BlockNum).ParentBlock Then Exit For
             Next Blockindex
-            Dim objBlock As Point
+            Dim parentCell As Point
             If Blockindex < .Blocks.Length Then
                 ParentNum = Blockindex
                 ' Only the listed entries of CrossRefAr are set, so a parent that is not listed is
                 ' not found.
                 For Blockindex = 0 To CShort(cmbBlockList.Items.Count - 1)
                     If CrossRefAr(Blockindex) = ParentNum Then
-                        objWaferDesc.GetUserFromRealSTR(strDie, strCol, .Blocks(BlockNum).BlockPt, .Blocks(CrossRefAr(Blockindex)).BlockName)
+                        objWaferDesc.GetUserFromRealSTR(strRow, strCol, .Blocks(BlockNum).BlockPt, .Blocks(CrossRefAr(Blockindex)).BlockName)
                         ' Selecting first reloads DieMapXAR and the headers with the parent, so
                         ' the searches below run on the parent's map.
                         cmbBlockList.SelectedIndex = Blockindex
                         For Blockindex2 = 0 To CShort(DieMapXAR.Rows.Count - 1)
-                            If DieMapXAR.Rows(Blockindex2)(0).ToString = strDie Then
-                                objBlock.X = Blockindex2
+                            If DieMapXAR.Rows(Blockindex2)(0).ToString = strRow Then
+                                parentCell.X = Blockindex2
                             End If
                         Next Blockindex2
                         For Blockindex2 = 1 To CShort(grdDieMap.Columns.Count - 1)
                             If grdDieMap.Columns(Blockindex2).HeaderText = strCol Then
-                                objBlock.Y = Blockindex2
+                                parentCell.Y = Blockindex2
                             End If
                         Next Blockindex2
-                        grdDieMap.CurrentCell = grdDieMap.Rows(objBlock.X).Cells(objBlock.Y)
+                        grdDieMap.CurrentCell = grdDieMap.Rows(parentCell.X).Cells(parentCell.Y)
                         Exit Sub
                     End If
                 Next Blockindex
@@ -426,9 +426,7 @@ Friend Class frmWaferSliderMap
 	End Sub
 
     Private Sub cmdResetMap_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdResetMap.Click
-        Dim msgstring As String
-        msgstring = "This will set test outcomes to UNTESTED on enabled dies in the entire wafer map. Do you wish to continue?"
-        If gUserMSGBox(msgstring, MsgBoxStyle.YesNo, "SolbeZa") = MsgBoxResult.Yes Then
+        If gUserMSGBox("This will set test outcomes to UNTESTED on enabled dies in the entire wafer map. Do you wish to continue?", MsgBoxStyle.YesNo, "SolbeZa") = MsgBoxResult.Yes Then
             objWaferDesc.ResetTestoutcomes()
             ' Reloads the shown block so the grid reflects the reset.
             cmbBlockList_ClickEvent(cmbBlockList, New System.EventArgs())
@@ -445,11 +443,11 @@ Friend Class frmWaferSliderMap
                 testout = CShort(cmbTestOutcome.SelectedIndex)
                 For row = 0 To CShort(.About.Rows - 1)
                     For col = 0 To CShort(.About.Columns - 1)
-                        Dim RCdex = New Point(row, col)
+                        Dim theDieIndex = New Point(row, col)
                         If testout <= 0 Then
-                            .DieON(RCdex) = True
+                            .DieON(theDieIndex) = True
                         Else
-                            .TestOutcome(RCdex) = 0
+                            .TestOutcome(theDieIndex) = 0
                         End If
                     Next col
                 Next row
@@ -484,22 +482,22 @@ Friend Class frmWaferSliderMap
     Private Sub RefreshTVNodes()
         Dim StrucIndex As Short
         Dim NodeFound As TreeNode
-        Dim WSent As clsBlockInfo
+        Dim wfStructure As clsBlockInfo
         Dim addedstr As New List(Of String)
         Try
             tvWFBlocks.Nodes.Clear()
-            Do 'until all in wsent have a parent
+            Do 'until every structure has been added
                 For StrucIndex = 0 To CShort(objWaferDesc.NumberOfStructures - 1)
-                    WSent = objWaferDesc.GetWaferStructure(StrucIndex, "")
-                    If addedstr.Contains(WSent.StrName) = False Then
-                        If WSent.ParentStructure = "" Then
-                            NodeFound = tvWFBlocks.Nodes.Add(WSent.StrName, WSent.StrName)
+                    wfStructure = objWaferDesc.GetWaferStructure(StrucIndex, "")
+                    If addedstr.Contains(wfStructure.StrName) = False Then
+                        If wfStructure.ParentStructure = "" Then
+                            NodeFound = tvWFBlocks.Nodes.Add(wfStructure.StrName, wfStructure.StrName)
                             NodeFound.Checked = True
-                            addedstr.Add(WSent.StrName)
-                        ElseIf addedstr.Contains(WSent.ParentStructure) Then
-                            NodeFound = LookupNodeRec(tvWFBlocks.Nodes, WSent.ParentStructure)
-                            NodeFound.Nodes.Add(WSent.StrName, WSent.StrName).Checked = True
-                            addedstr.Add(WSent.StrName)
+                            addedstr.Add(wfStructure.StrName)
+                        ElseIf addedstr.Contains(wfStructure.ParentStructure) Then
+                            NodeFound = LookupNodeRec(tvWFBlocks.Nodes, wfStructure.ParentStructure)
+                            NodeFound.Nodes.Add(wfStructure.StrName, wfStructure.StrName).Checked = True
+                            addedstr.Add(wfStructure.StrName)
                         End If
                     End If
                 Next StrucIndex
@@ -572,23 +570,23 @@ Friend Class frmWaferSliderMap
 	''' </summary>
 	Private Sub RefreshTotalSelected()
 		Dim row, col, TestOutcode As Short
-		Dim TectCountBT, TestOutcodeBT As Short
+		Dim onCount, matchCount As Short
 		TestOutcode = CShort(cmbTestOutcome.SelectedIndex - 1)
 		If TestOutcode < 0 Then TestOutcode = 0
 		With objWaferDesc.Blocks(PrevIndex)
 			For row = 0 To CShort(.About.Rows - 1)
 				For col = 0 To CShort(.About.Columns - 1)
-                    Dim RCdex = New Point(row, col)
-					If .DieON(RCdex) Then
-						TectCountBT = CShort(TectCountBT + 1)
-						If .TestOutcome(RCdex) = TestOutcode Then
-							TestOutcodeBT = CShort(TestOutcodeBT + 1)
+                    Dim theDieIndex = New Point(row, col)
+					If .DieON(theDieIndex) Then
+						onCount = CShort(onCount + 1)
+						If .TestOutcome(theDieIndex) = TestOutcode Then
+							matchCount = CShort(matchCount + 1)
 						End If
 					End If
 				Next col
 			Next row
 		End With
-		lblDiesTotal.Text = "ON: " & CStr(TectCountBT) & "  TestOut:" & CStr(TestOutcodeBT)
+		lblDiesTotal.Text = "ON: " & CStr(onCount) & "  TestOut:" & CStr(matchCount)
 	End Sub
 
     ''' <summary>
@@ -597,13 +595,12 @@ Friend Class frmWaferSliderMap
     ''' </summary>
     Private Sub tvWFBlocks_AfterCheck(ByVal eventSender As Object, ByVal eventArgs As TreeViewEventArgs) Handles tvWFBlocks.AfterCheck
         Dim Node As TreeNode = eventArgs.Node
-        Dim year As Short
-        For year = 0 To CShort(tvWFBlocks.Nodes.Count - 1)
-            If tvWFBlocks.Nodes(year).Checked Then Exit For
+        Dim rootIndex As Short
+        For rootIndex = 0 To CShort(tvWFBlocks.Nodes.Count - 1)
+            If tvWFBlocks.Nodes(rootIndex).Checked Then Exit For
         Next
-        If year >= tvWFBlocks.Nodes.Count Then
-            Dim Msgstring As String = "You must have at least one block type selected"
-            gUserMSGBox(Msgstring, MsgBoxStyle.OkOnly, "SolbeZa")
+        If rootIndex >= tvWFBlocks.Nodes.Count Then
+            gUserMSGBox("You must have at least one block type selected", MsgBoxStyle.OkOnly, "SolbeZa")
             Node.Checked = True
         Else
             SubFilterBlocks()
@@ -631,26 +628,24 @@ Friend Class frmWaferSliderMap
         If grdDieMap.CurrentCell IsNot Nothing AndAlso TypeOf grdDieMap.CurrentCell Is DataGridViewCheckBoxCell And (grdDieMap.IsCurrentCellDirty = True Or TypeOf e Is DataGridViewCellEventArgs) Then
             If grdDieMap.IsCurrentCellDirty Then grdDieMap.CommitEdit(DataGridViewDataErrorContexts.Commit)
             Try
-                Dim c, r, currowIndex, curcolIndex As Short
+                Dim r, c, curcolIndex, currowIndex As Short
                 Dim curchked As Boolean
-                ' As named, currowIndex holds the grid column index and curcolIndex holds the row
-                ' index.
-                currowIndex = CShort(grdDieMap.CurrentCell.ColumnIndex)
-                curcolIndex = CShort(grdDieMap.CurrentCell.RowIndex)
-                r = currowIndex
+                curcolIndex = CShort(grdDieMap.CurrentCell.ColumnIndex)
+                currowIndex = CShort(grdDieMap.CurrentCell.RowIndex)
                 c = curcolIndex
+                r = currowIndex
                 curchked = CBool(grdDieMap.CurrentCell.Value)
                 With objWaferDesc.Blocks(CrossRefAr(cmbBlockList.SelectedIndex))
                     ' Row select sets every die column of the current table row. Column select
                     ' sets the current column in every row.
                     If chkRowSel.Checked = True Then
-                        For r = 0 To CShort(.About.Columns - 1)
-                            DieMapXAR.Rows(curcolIndex)(1 + r) = curchked
+                        For c = 0 To CShort(.About.Columns - 1)
+                            DieMapXAR.Rows(currowIndex)(1 + c) = curchked
                         Next
                     End If
                     If chkColSel.Checked = True Then
-                        For c = 0 To CShort(.About.Rows - 1)
-                            DieMapXAR.Rows(c)(currowIndex) = curchked
+                        For r = 0 To CShort(.About.Rows - 1)
+                            DieMapXAR.Rows(r)(curcolIndex) = curchked
                         Next
                     End If
                 End With
