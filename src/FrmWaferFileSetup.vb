@@ -34,7 +34,7 @@ Public Class FrmWaferFileSetup
         Dim s As System.IO.StreamReader
         Dim readingDies As Boolean = False
         Dim diedatastr() As String = Nothing
-        Dim striddata As clsWaferDesc.MapFList
+        Dim dieEntry As clsWaferDesc.MapFList
         Dim RadialDist As Single = 0.0
         Dim RadialAngle As Single = 0.0
         Dim RotationAngle As Single = 0.0
@@ -66,38 +66,38 @@ Public Class FrmWaferFileSetup
                 End If
                 If readingDies = True And indieData <> "" Then
                     diedatastr = Split(indieData, ",")
-                    striddata = New clsWaferDesc.MapFList
-                    striddata.Id = diedatastr(0).ToString
-                    striddata.XLoc = diedatastr(1).ToString
-                    striddata.YLoc = diedatastr(2).ToString
+                    dieEntry = New clsWaferDesc.MapFList
+                    dieEntry.Id = diedatastr(0).ToString
+                    dieEntry.XLoc = diedatastr(1).ToString
+                    dieEntry.YLoc = diedatastr(2).ToString
 
                     ' A die at the origin stays there, and has no angle to rotate.
-                    If CSng(TxtBxRotateXY.Text) <> 0 And IsNumeric(striddata.XLoc) AndAlso (striddata.XLoc <> 0 Or striddata.YLoc <> 0) Then
+                    If CSng(TxtBxRotateXY.Text) <> 0 And IsNumeric(dieEntry.XLoc) AndAlso (dieEntry.XLoc <> 0 Or dieEntry.YLoc <> 0) Then
 
                         RotationAngle = (TxtBxRotateXY.Text * Math.PI) / 180
 
-                        RadialDist = Math.Sqrt(striddata.XLoc ^ 2 + striddata.YLoc ^ 2)
+                        RadialDist = Math.Sqrt(dieEntry.XLoc ^ 2 + dieEntry.YLoc ^ 2)
                         ' Atan only returns angles between -90 and +90 degrees. Negative X adds pi to
                         ' reach the correct half-plane, and negative Y adds 2*pi to keep the angle
                         ' positive. Example: (-1,1) gives -pi/4 + pi = 3*pi/4, and rotating by 90 then
                         ' gives (-1,-1).
-                        RadialAngle = Math.Atan(striddata.YLoc / striddata.XLoc)
-                        If CSng(striddata.XLoc) < 0 Then
+                        RadialAngle = Math.Atan(dieEntry.YLoc / dieEntry.XLoc)
+                        If CSng(dieEntry.XLoc) < 0 Then
                             RadialAngle = RadialAngle + Math.PI
-                        ElseIf CSng(striddata.YLoc) < 0 Then
+                        ElseIf CSng(dieEntry.YLoc) < 0 Then
                             RadialAngle = RadialAngle + (2 * Math.PI)
                         End If
                         RadialAngle = RadialAngle + RotationAngle
-                        striddata.XLoc = (RadialDist * Math.Cos(RadialAngle)).ToString
-                        striddata.YLoc = (RadialDist * Math.Sin(RadialAngle)).ToString
+                        dieEntry.XLoc = (RadialDist * Math.Cos(RadialAngle)).ToString
+                        dieEntry.YLoc = (RadialDist * Math.Sin(RadialAngle)).ToString
                     End If
 
                     ' Rows whose X is not numeric are listed but kept out of strdata, so list
                     ' positions and strdata positions can differ.
-                    If IsNumeric(striddata.XLoc) Then
-                        strdata.Add(striddata)
+                    If IsNumeric(dieEntry.XLoc) Then
+                        strdata.Add(dieEntry)
                     End If
-                    LstBxDieData.Items.Add(striddata.Id & "," & striddata.XLoc & "," & striddata.YLoc)
+                    LstBxDieData.Items.Add(dieEntry.Id & "," & dieEntry.XLoc & "," & dieEntry.YLoc)
                 End If
             End While
         Finally
@@ -109,28 +109,24 @@ Public Class FrmWaferFileSetup
     End Sub
 
     Private Sub BtnGetDieOffsets_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnGetDieOffsets.Click
-        Dim ProberData As String
         Dim ProbCoord() As String
         Dim XCoord, Ycoord As Single
-        ' These locals hide the public fields of the same name, so this handler never changes
-        ' those fields.
-        Dim RefXDieLoc, RefYDieLoc As Single
+        Dim WPosX, WPosY As Single
 
         Try
             Call IBWrite("R" & objProber.EOString)
-            ProberData = IBRead(-1, False)
-            ProbCoord = Split(ProcessStringStripLeftnRight(ProberData, "R", objProber.EOString), "X")
+            ProbCoord = Split(ProcessStringStripLeftnRight(IBRead(-1, False), "R", objProber.EOString), "X")
             ' The first piece of the reply holds Y after a one-character prefix. Both values are
             ' divided by 10, e.g. 1234 becomes 123.4.
             Ycoord = CSng(Mid(ProbCoord(0), 2, Len(ProbCoord(0)) - 1)) / 10
             XCoord = CSng(ProbCoord(1)) / 10
-            RefXDieLoc = objProber.WCenter.X - objWaferDesc.RefDieXOffs
-            RefYDieLoc = objProber.WCenter.Y - objWaferDesc.RefDieYOffs
-            TxtBxRefDieXoffset.Text = (XCoord - RefXDieLoc).ToString
-            TxtBxRefDieYoffset.Text = (Ycoord - RefYDieLoc).ToString
+            WPosX = objProber.WCenter.X - objWaferDesc.RefDieXOffs
+            WPosY = objProber.WCenter.Y - objWaferDesc.RefDieYOffs
+            TxtBxRefDieXoffset.Text = (XCoord - WPosX).ToString
+            TxtBxRefDieYoffset.Text = (Ycoord - WPosY).ToString
 
-            objWaferDesc.Blocks(0).About.ColRefOffset = XCoord - RefXDieLoc
-            objWaferDesc.Blocks(0).About.RowRefOffset = Ycoord - RefYDieLoc
+            objWaferDesc.Blocks(0).About.ColRefOffset = XCoord - WPosX
+            objWaferDesc.Blocks(0).About.RowRefOffset = Ycoord - WPosY
         Catch ex As Exception
             ExceptionHandler("BtnGetDieOffsets_Click", ex, "FrmWaferFileSetup: ")
         End Try

@@ -89,17 +89,15 @@ Friend Class frmWaferDescription
         Dim ParentRefRowOffset As Single
         Dim ParentRefColOffset As Single
         Try
-            Dim buf As String = Space(30)
             IBWrite("R" & objProber.EOString) 'Get reference die information
-            buf = IBRead(-1, False)
             ' The reply has "R" and the end-of-string stripped and is split at "X". The first part
             ' carries the Y value and the second the X value.
-            Dim WPos() As String = Split(ProcessStringStripLeftnRight(buf, "R", objProber.EOString), "X")
+            Dim ProbCoord() As String = Split(ProcessStringStripLeftnRight(IBRead(-1, False), "R", objProber.EOString), "X")
 
             ' The first character of the Y part is dropped, and both values are divided by 10. So
             ' digits 1234 become 123.4.
-            RefYDieImgPos = CSng(Mid(WPos(0), 2, Len(WPos(0)) - 1)) / 10
-            RefXDieImgPos = CSng(WPos(1)) / 10
+            RefYDieImgPos = CSng(Mid(ProbCoord(0), 2, Len(ProbCoord(0)) - 1)) / 10
+            RefXDieImgPos = CSng(ProbCoord(1)) / 10
             WPosX = objProber.WCenter.X - objWaferDesc.RefDieXOffs
             WPosY = objProber.WCenter.Y - objWaferDesc.RefDieYOffs
 
@@ -165,12 +163,9 @@ Friend Class frmWaferDescription
         selectedMapNumber = objWaferDesc.MapCrossRefXAR.Item(ind).MapNumber
 
         If selectedMapNumber <> objTester.WaferMapNumber Then
-            Dim s As String = "Do you wish to store the old map first?"
-            Dim Style As MsgBoxStyle = MsgBoxStyle.YesNo
-            Dim title As String = "SolbeZa"
             ' The old map is stored while WaferMapNumber still holds its number, before it is
             ' switched below.
-            If (gUserMSGBox(s, Style, title) = MsgBoxResult.Yes) Then
+            If (gUserMSGBox("Do you wish to store the old map first?", MsgBoxStyle.YesNo, "SolbeZa") = MsgBoxResult.Yes) Then
                 objWaferDesc.StoreParameters(-1)
             End If
             objTester.WaferMapNumber = selectedMapNumber
@@ -252,18 +247,15 @@ Friend Class frmWaferDescription
 
     End Sub
     Private Sub cmdAddMap_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdAddMap.Click
-        Dim MapId As String = InputBox("Please Enter the Map Name")
+        Dim NewMapName As String = InputBox("Please Enter the Map Name")
 
         Dim max As Short
-        If MapId <> "" Then
+        If NewMapName <> "" Then
 
             If objWaferDesc.MapCrossRefXAR.Exists(Function(FMapInfo As clsWaferDesc.clsWaferMapItem)
-                                                      Return FMapInfo.MapName = MapId
+                                                      Return FMapInfo.MapName = NewMapName
                                                   End Function) Then
-                Dim s As String = "The map with this name already exists. Please try again."
-                Dim Style As MsgBoxStyle = MsgBoxStyle.OkOnly
-                Dim title As String = "SolbeZa"
-                Call gUserMSGBox(s, Style, title)
+                Call gUserMSGBox("The map with this name already exists. Please try again.", MsgBoxStyle.OkOnly, "SolbeZa")
             Else
                 Dim NewMapNum As Int16
 
@@ -283,7 +275,7 @@ Friend Class frmWaferDescription
                     Call gUserMSGBox("All 32 map numbers are in use. Please remove a map first.", MsgBoxStyle.OkOnly, "SolbeZa")
                     Exit Sub
                 End If
-                objWaferDesc.MapCrossRefXAR.Add(New clsWaferDesc.clsWaferMapItem() With {.MapName = MapId, .MapNumber = NewMapNum})
+                objWaferDesc.MapCrossRefXAR.Add(New clsWaferDesc.clsWaferMapItem() With {.MapName = NewMapName, .MapNumber = NewMapNum})
                 objTester.WaferMapNumber = NewMapNum
                 objWaferDesc.StoreParameters(-1)
                 RefreshMapCombo(cmbMapNumber)
@@ -334,8 +326,7 @@ Friend Class frmWaferDescription
 
     Private Sub tvWFBlocks_AfterLabelEdit(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.NodeLabelEditEventArgs) Handles tvWFBlocks.AfterLabelEdit
         Dim Cancel As Boolean = eventArgs.CancelEdit
-        Dim NewLabel As String = eventArgs.Label
-        If RenameBlock(NewLabel) = False Then
+        If RenameBlock(eventArgs.Label) = False Then
             txtBlockName.Text = CurWS.StrName
             eventArgs.CancelEdit = True
         End If
@@ -807,7 +798,7 @@ Friend Class frmWaferDescription
         objReader = File.OpenText(StrFileName)
         Dim dataln As Boolean = False
         Dim arr As Object = Nothing
-        Dim mystring As clsWaferDesc.MapFList
+        Dim dieEntry As clsWaferDesc.MapFList
         Dim CalcDist As Single = 0
         Dim CalcAngle As Single = 0
         Dim RotateAngle As Single = 0
@@ -838,7 +829,7 @@ Friend Class frmWaferDescription
                     'Rotate the reference die XY values
                     ' A reference die at the origin stays there, and has no angle to rotate.
                     If TxtBxRotateXY.Text <> 0 And (RefXDieLoc <> 0 Or RefYDieLoc <> 0) Then
-                        RotateAngle = CSng(TxtBxRotateXY.Text) * 3.141592653589793 / 180 ' converted to radians
+                        RotateAngle = CSng(TxtBxRotateXY.Text) * Math.PI / 180 ' converted to radians
 
                         CalcDist = Math.Sqrt(TxtBxRefDieXLoc.Text ^ 2 + TxtBxRefDieYLoc.Text ^ 2)    ' Calculated the distance
                         ' When X is zero the division gives plus or minus infinity, and Atan returns
@@ -848,9 +839,9 @@ Friend Class frmWaferDescription
                         ' Atan only returns -90 to 90 degrees. Adding 180 covers the left half-plane,
                         ' and adding 360 keeps the lower right quadrant positive.
                         If TxtBxRefDieXLoc.Text < 0 Then                                             ' If x is negative then you add 180 degrees
-                            CalcAngle = CalcAngle + 3.141592653589793
+                            CalcAngle = CalcAngle + Math.PI
                         ElseIf TxtBxRefDieYLoc.Text < 0 Then
-                            CalcAngle = CalcAngle + 6.283185307179586 '360 degrees in radians
+                            CalcAngle = CalcAngle + (2 * Math.PI) '360 degrees in radians
                         End If
 
                         CalcAngle = CalcAngle + RotateAngle     ' Rotate by inputed angle
@@ -872,33 +863,33 @@ Friend Class frmWaferDescription
 
                 If dataln = True And line <> "" Then
                     arr = Split(line, ",")
-                    mystring = New clsWaferDesc.MapFList()
-                    mystring.Id = arr(0).ToString
-                    mystring.XLoc = arr(1).ToString
-                    mystring.YLoc = arr(2).ToString
+                    dieEntry = New clsWaferDesc.MapFList()
+                    dieEntry.Id = arr(0).ToString
+                    dieEntry.XLoc = arr(1).ToString
+                    dieEntry.YLoc = arr(2).ToString
                     '*****************************************************************************************************************
                     'Rotate the die XY values
                     ' A die at the origin stays there, and has no angle to rotate.
-                    If Not TxtBxRotateXY.Text = 0 And IsNumeric(mystring.XLoc) = True AndAlso (mystring.XLoc <> 0 Or mystring.YLoc <> 0) Then
-                        RotateAngle = CSng(TxtBxRotateXY.Text) * 3.141592653589793 / 180 ' converted to radians
+                    If Not TxtBxRotateXY.Text = 0 And IsNumeric(dieEntry.XLoc) = True AndAlso (dieEntry.XLoc <> 0 Or dieEntry.YLoc <> 0) Then
+                        RotateAngle = CSng(TxtBxRotateXY.Text) * Math.PI / 180 ' converted to radians
 
-                        CalcDist = Math.Sqrt(mystring.XLoc ^ 2 + mystring.YLoc ^ 2)    ' Calculated the distance
-                        CalcAngle = Math.Atan(mystring.YLoc / mystring.XLoc)  ' calculated the angle
-                        If mystring.XLoc < 0 Then                                             ' If x is negative then you add 180 degrees
-                            CalcAngle = CalcAngle + 3.141592653589793
-                        ElseIf mystring.YLoc < 0 Then
-                            CalcAngle = CalcAngle + 6.283185307179586 '360 degrees in radians
+                        CalcDist = Math.Sqrt(dieEntry.XLoc ^ 2 + dieEntry.YLoc ^ 2)    ' Calculated the distance
+                        CalcAngle = Math.Atan(dieEntry.YLoc / dieEntry.XLoc)  ' calculated the angle
+                        If dieEntry.XLoc < 0 Then                                             ' If x is negative then you add 180 degrees
+                            CalcAngle = CalcAngle + Math.PI
+                        ElseIf dieEntry.YLoc < 0 Then
+                            CalcAngle = CalcAngle + (2 * Math.PI) '360 degrees in radians
                         End If
 
                         CalcAngle = CalcAngle + RotateAngle     ' Rotate by inputed angle
-                        mystring.XLoc = CalcDist * Math.Cos(CalcAngle)
-                        mystring.YLoc = CalcDist * Math.Sin(CalcAngle)
+                        dieEntry.XLoc = CalcDist * Math.Cos(CalcAngle)
+                        dieEntry.YLoc = CalcDist * Math.Sin(CalcAngle)
                     End If
                     '*****************************************************************************************************************
-                    If IsNumeric(mystring.XLoc) = True Then
-                        strdata.Add(mystring)
+                    If IsNumeric(dieEntry.XLoc) = True Then
+                        strdata.Add(dieEntry)
                     End If
-                    LstBxDieData.Items.Add(mystring.Id & "," & mystring.XLoc & "," & mystring.YLoc)
+                    LstBxDieData.Items.Add(dieEntry.Id & "," & dieEntry.XLoc & "," & dieEntry.YLoc)
 
                 End If
 
@@ -938,11 +929,10 @@ Friend Class frmWaferDescription
 
         Try
             IBWrite("R" & objProber.EOString) ' Get reference die information 
-            Dim buf As String = IBRead(-1, False)
-            Dim WPos() As String = Split(ProcessStringStripLeftnRight(buf, "R", objProber.EOString), "X")
+            Dim ProbCoord() As String = Split(ProcessStringStripLeftnRight(IBRead(-1, False), "R", objProber.EOString), "X")
 
-            RefYDieImgPos = CSng(Mid(WPos(0), 2, Len(WPos(0)) - 1)) / 10
-            RefXDieImgPos = CSng(WPos(1)) / 10
+            RefYDieImgPos = CSng(Mid(ProbCoord(0), 2, Len(ProbCoord(0)) - 1)) / 10
+            RefXDieImgPos = CSng(ProbCoord(1)) / 10
             WPosX = objProber.WCenter.X - objWaferDesc.RefDieXOffs  ' Prober Center Position (microns) - reference die offset
             WPosY = objProber.WCenter.Y - objWaferDesc.RefDieYOffs  ' Prober Center Position (microns) - reference die offset
 
