@@ -7,12 +7,12 @@ Imports System.Reflection
 ''' </summary>
 <TestFixture>
 Public Class WaferDescTests
-    Private Dir As String
+    Private TempDir As String
 
     <SetUp>
     Public Sub Setup()
-        Dir = Path.Combine(Path.GetTempPath(), "wdt" & Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(Dir)
+        TempDir = Path.Combine(Path.GetTempPath(), "wdt" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(TempDir)
         ModMain.objTester.WaferMapNumber = 1
         ModMain.QST = New Quasi97.Application With {.MsgBoxAnswer = MsgBoxResult.Ok}
     End Sub
@@ -21,7 +21,7 @@ Public Class WaferDescTests
     Public Sub TearDown()
         ModMain.objWaferDesc.CloseDbase()
         ModMain.QST = Nothing
-        Directory.Delete(Dir, True)
+        Directory.Delete(TempDir, True)
     End Sub
 
     ''' <summary>
@@ -29,7 +29,7 @@ Public Class WaferDescTests
     ''' prefix R), with child "Sl" (2 x 2, prefix S) added, Build Wafer Setup.
     ''' </summary>
     Private Function NewBuiltSetup(ByVal name As String) As clsWaferDesc
-        Dim file As String = Path.Combine(Dir, name)
+        Dim file As String = Path.Combine(TempDir, name)
         FileCopy(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../src/Data/wfsetups.mdt"), file)
         Dim w As New clsWaferDesc
         ModMain.objWaferDesc = w
@@ -98,7 +98,7 @@ Public Class WaferDescTests
         w.Blocks(3).DieON(New Point(0, 1)) = True
         w.StoreParameters(-1)
         ' Save As
-        Dim copy As String = Path.Combine(Dir, "copy.mdb")
+        Dim copy As String = Path.Combine(TempDir, "copy.mdb")
         w.CloseDbase()
         FileCopy(w.SetupName, copy)
         w.SetDBase(copy)
@@ -135,7 +135,7 @@ Public Class WaferDescTests
             Sub()
                 StartAddIn()
                 ' File > New, as the menu does it; then Open.
-                Dim file As String = Path.Combine(Dir, "new.mdb")
+                Dim file As String = Path.Combine(TempDir, "new.mdb")
                 ModMain.objWaferDesc = New clsWaferDesc
                 FileCopy(Path.Combine(DataFolder, "wfsetups.mdt"), file)
                 ModMain.objWaferDesc.SetDBase(file)
@@ -151,11 +151,11 @@ Public Class WaferDescTests
     <Test>
     Public Sub OpeningAFileThatIsNoSetup_KeepsTheOpenSetup()
         Dim w = NewBuiltSetup("k.mdb")
-        Dim bad As String = Path.Combine(Dir, "notasetup.mdb")
+        Dim bad As String = Path.Combine(TempDir, "notasetup.mdb")
         File.WriteAllText(bad, "not a wafer setup")
         Assert.That(ModMain.gfrmMain.OpenWaferSetup(bad), Iz.False)
         Assert.That(Host.Messages, Has.Some.Contains("not a database"))
-        Assert.That(w.SetupName, Iz.EqualTo(Path.Combine(Dir, "k.mdb")))
+        Assert.That(w.SetupName, Iz.EqualTo(Path.Combine(TempDir, "k.mdb")))
         w.RestoreParameters(-1)
         Assert.That(w.Blocks.Length, Iz.EqualTo(7))
     End Sub
@@ -308,7 +308,7 @@ Public Class WaferDescTests
     <Test>
     Public Sub WaferSetupBuildMap_PlacesTheFileDiesAroundTheChosenRefDie()
         NewBuiltSetup("w.mdb")
-        Dim dies As String = Path.Combine(Dir, "dies.txt")
+        Dim dies As String = Path.Combine(TempDir, "dies.txt")
         File.WriteAllLines(dies, {"REFDIE", "Name:D1", "X:1000", "Y:2000", "DIESTOTEST", "NAME,XLOC,YLOC", "D1,1000,2000", "D2,3000,2500", "D3,5000,4000", "D4,7000,9000"})
         GShowForm(ModMain.gFrmWaferSetup, GetType(FrmWaferFileSetup))
         With ModMain.gFrmWaferSetup
@@ -336,7 +336,7 @@ Public Class WaferDescTests
     <Test>
     Public Sub DieFileWithADieAtTheOriginAndATrailingBlankLine_LoadsEveryDie()
         NewBuiltSetup("d.mdb")
-        Dim dies As String = Path.Combine(Dir, "dies.txt")
+        Dim dies As String = Path.Combine(TempDir, "dies.txt")
         File.WriteAllLines(dies, {"REFDIE", "Name:D0", "X:0", "Y:0", "DIESTOTEST", "NAME,XLOC,YLOC", "D0,0,0", "D1,1000,0", ""})
         GShowForm(ModMain.gFrmWaferDescr, GetType(frmWaferDescription))
         With ModMain.gFrmWaferDescr
@@ -402,7 +402,7 @@ Public Class WaferDescTests
     Public Sub MapFileMode_ForwardStepReachesTheLastDieOfTheFile()
         StartAddIn().ShowUserMenu()
         NewBuiltSetup("mf.mdb")
-        Dim dies As String = Path.Combine(Dir, "dies.txt")
+        Dim dies As String = Path.Combine(TempDir, "dies.txt")
         File.WriteAllLines(dies, {"DIESTOTEST", "NAME,XLOC,YLOC", "D1,1000,2000", "D2,3000,2500", "D3,5000,4000"})
         GShowForm(ModMain.gFrmWaferSetup, GetType(FrmWaferFileSetup))
         ModMain.gFrmWaferSetup.LoadDieFile(dies)

@@ -3,98 +3,98 @@
 Namespace Microsoft.VisualBasic.PowerPacks
 
     Public MustInherit Class Shape
-        Private lBounds As New Rectangle(0, 0, 75, 23)
-        Private lBackColor As Color = SystemColors.Control
-        Private lBorderColor As Color = SystemColors.WindowText
-        Private lFillColor As Color = Color.Transparent
-        Private lVisible As Boolean = True
+        Private mBounds As New Rectangle(0, 0, 75, 23)
+        Private mBackColor As Color = SystemColors.Control
+        Private mBorderColor As Color = SystemColors.WindowText
+        Private mFillColor As Color = Color.Transparent
+        Private mVisible As Boolean = True
         Public Property Name As String
         Friend Parent As ShapeContainer
 
         Public Property BackColor As Color
             Get
-                Return lBackColor
+                Return mBackColor
             End Get
             Set(ByVal value As Color)
-                lBackColor = value
+                mBackColor = value
                 Redraw()
             End Set
         End Property
         Public Property BorderColor As Color
             Get
-                Return lBorderColor
+                Return mBorderColor
             End Get
             Set(ByVal value As Color)
-                lBorderColor = value
+                mBorderColor = value
                 Redraw()
             End Set
         End Property
         Public Property FillColor As Color
             Get
-                Return lFillColor
+                Return mFillColor
             End Get
             Set(ByVal value As Color)
-                lFillColor = value
+                mFillColor = value
                 Redraw()
             End Set
         End Property
         Public Property Visible As Boolean
             Get
-                Return lVisible
+                Return mVisible
             End Get
             Set(ByVal value As Boolean)
-                lVisible = value
+                mVisible = value
                 Redraw()
             End Set
         End Property
         Public Property Location As Point
             Get
-                Return lBounds.Location
+                Return mBounds.Location
             End Get
             Set(ByVal value As Point)
-                lBounds.Location = value
+                mBounds.Location = value
                 Redraw()
             End Set
         End Property
         Public Property Size As Size
             Get
-                Return lBounds.Size
+                Return mBounds.Size
             End Get
             Set(ByVal value As Size)
-                lBounds.Size = value
+                mBounds.Size = value
                 Redraw()
             End Set
         End Property
         Public Property Left As Integer
             Get
-                Return lBounds.X
+                Return mBounds.X
             End Get
             Set(ByVal value As Integer)
-                Location = New Point(value, lBounds.Y)
+                Location = New Point(value, mBounds.Y)
             End Set
         End Property
         Public Property Top As Integer
             Get
-                Return lBounds.Y
+                Return mBounds.Y
             End Get
             Set(ByVal value As Integer)
-                Location = New Point(lBounds.X, value)
+                Location = New Point(mBounds.X, value)
             End Set
         End Property
         Public Property Width As Integer
             Get
-                Return lBounds.Width
+                Return mBounds.Width
             End Get
             Set(ByVal value As Integer)
-                Size = New Size(value, lBounds.Height)
+                Size = New Size(value, mBounds.Height)
             End Set
         End Property
         Public Property Height As Integer
             Get
-                Return lBounds.Height
+                Return mBounds.Height
             End Get
             Set(ByVal value As Integer)
-                Size = New Size(lBounds.Width, value)
+                Size = New Size(mBounds.Width, value)
             End Set
         End Property
 
@@ -103,9 +103,9 @@ Namespace Microsoft.VisualBasic.PowerPacks
         End Sub
 
         Friend Sub Draw(ByVal g As Graphics)
-            If Not lVisible Then Exit Sub
-            Dim r As New Rectangle(lBounds.X, lBounds.Y, lBounds.Width - 1, lBounds.Height - 1)
-            Using fill As New SolidBrush(If(lFillColor.A = 0, lBackColor, lFillColor)), pen As New Pen(lBorderColor)
+            If Not mVisible Then Exit Sub
+            Dim r As New Rectangle(mBounds.X, mBounds.Y, mBounds.Width - 1, mBounds.Height - 1)
+            Using fill As New SolidBrush(If(mFillColor.A = 0, mBackColor, mFillColor)), pen As New Pen(mBorderColor)
                 If fill.Color.A <> 0 Then FillShape(g, fill, r)
                 DrawShape(g, pen, r)
             End Using

@@ -70,15 +70,13 @@ Namespace Quasi97
             Dim state As Boolean
             Dim stopRun As Boolean
             Dim grade As String
-            Dim lastHead As Integer
             Dim test As Object
             Dim st As Object
             Dim res As ResultNet
 
             For c As Integer = 1 To TestSequencer.Cycles
                 mDriver.ProductionTestEvents_RunTestInitiate()
-                lastHead = Math.Min(SystemParameters.NumberOfHeads - 1, OptionsParameters.hdSelect.Upperbound(1))
-                For h As Short = 0 To lastHead
+                For h As Short = 0 To Math.Min(SystemParameters.NumberOfHeads - 1, OptionsParameters.hdSelect.Upperbound(1))
                     If CBool(OptionsParameters.hdSelect(h, 1)) Then
                         QuasiParameters.CurrentHead = h
                         stopRun = ProductionStopped()
