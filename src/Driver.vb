@@ -282,9 +282,9 @@ Public Class Driver
                 Else
 
                     blockIdx = objProber.CurrentBlock
-                    ' The search starts in the current block, and blockIdx is ByRef. If it comes back
-                    ' changed, the block ran out of sliders. Its grades are stored, and production
-                    ' breaks instead of moving into the next block.
+                    ' The search starts in the current block, and blockIdx is ByRef. If it comes
+                    ' back changed, the block ran out of sliders. Its grades are stored, and
+                    ' production breaks instead of moving into the next block.
                     Dim found As Boolean = objWaferDesc.FindNextEnabledSlider(blockIdx, xDie, yDie)
                     If blockIdx <> objProber.CurrentBlock Then
                         objWaferDesc.StoreParameters(objProber.CurrentBlock) 'Save all grades before advancing to the next block
@@ -524,7 +524,8 @@ Public Class Driver
                     End If
 
 
-                    ' At the engineer level the automatic log change is turned off for each moved head.
+                    ' At the engineer level the automatic log change is turned off for each moved
+                    ' head.
                     If QST.QuasiParameters.SecurityLevel = enumSecurityLevel.Engineer Then
                         objProber.AutoLogChange(False)
                     End If
